@@ -1,0 +1,132 @@
+Imports System.Text.RegularExpressions
+Imports iArt.Interfaces.CommonFunctions
+Imports System.Net.WebClient
+Imports iArt
+Imports iArt.Interfaces
+Imports iArt.Interfaces.Lyrics
+
+Module mdlCommon
+
+    Public Class downloadParamaters
+        Public useSpecialEncoding As Boolean
+        Public useEncoder As Text.Encoding
+        Public useCustomWC As Net.WebClient
+    End Class
+
+    ''' <summary>
+    ''' Throws when no bytes come back. Otherwise it returns decoded text, never Nothing.
+    ''' </summary>
+    Public Function GetPage(ByVal URL As String, Optional ByVal ext As downloadParamaters = Nothing) As String
+
+        Dim pageByte As Byte()
+        If (ext IsNot Nothing) AndAlso (ext.useCustomWC IsNot Nothing) Then
+            pageByte = mdlWeb.GetURLCache(URL, ext.useCustomWC)
+        Else
+            pageByte = mdlWeb.GetURLCache(URL)
+        End If
+        If (pageByte Is Nothing) Then
+            Throw New Exception("Page not available. Site is down, or your internet settings and firewall need to be checked")
+        End If
+
+        Dim Convertion As String = System.Text.Encoding.UTF8.GetString(pageByte)
+        ' The UTF-8 pass only locates the charset declaration. The match runs to the last quote on
+        ' that line, so charset=utf-8" gives utf-8.
+        Dim re As New Regex("charset\=.*\""")
+        Dim mc As Match = re.Match(Convertion)
+        Dim Encoder As String = ""
+        If mc.Value <> "" Then
+            Encoder = mc.Value
+            Encoder = Replace(Encoder, "charset=", "")
+            Encoder = Replace(Encoder, """", "")
+        End If
+        If (ext IsNot Nothing) AndAlso (ext.useSpecialEncoding) Then
+            ' useSpecialEncoding overrides the declared charset and needs useEncoder to be set.
+            Encoder = ext.useEncoder.BodyName
+        End If
+        Dim Convertion_strange As String = ""
+        If Encoder <> "" Then
+            ' A rejected encoding name, or an empty result, falls through to UTF-8 below.
+            Try
+                Convertion_strange = System.Text.Encoding.GetEncoding(Encoder).GetString(pageByte)
+            Catch ex As Exception
+
+            End Try
+
+        End If
+        If Convertion_strange = "" Then
+            Convertion_strange = System.Text.Encoding.UTF8.GetString(pageByte)
+            If Convertion_strange.Contains("�") Then
+                Convertion_strange = Convertion_strange.Replace("�", "")
+            End If
+
+        End If
+
+        Try
+            For i = 0 To 32
+                ' For 0–127 Chr and ChrW agree. For 128–160 Chr follows the ANSI code page.
+                Convertion_strange = Convertion_strange.Replace(ChrW(i), Chr(i))
+            Next i
+            For i = 127 To 160
+                Convertion_strange = Convertion_strange.Replace(ChrW(i), Chr(i))
+            Next
+        Catch ex As Exception
+
+        End Try
+        Return Convertion_strange
+    End Function
+    Public ExtraInfo As String
+    Public Sub LogExtra(ByVal Text As String)
+        ' Every entry starts with a line break, and nothing here clears the log.
+        ExtraInfo = ExtraInfo & vbCrLf & Text
+    End Sub
+
+    Public Function GetInBetween(ByVal page As String, ByVal startM As String, ByVal endM As String, ByVal keepVBCRLF As Boolean) As String
+        If keepVBCRLF Then
+        Else
+            page = page.Replace(vbCr, "")
+            page = page.Replace(vbLf, "")
+        End If
+        ' Pipes are removed before searching, so results never contain them.
+        page = page.Replace("|", "")
+        If Debugger.IsAttached Then
+            System.IO.File.WriteAllText("C:\Users\Galranix\temp.html", page)
+        End If
+        Dim A As Integer = InStr(page, startM, CompareMethod.Text)
+        ' InStr is 1-based, case-insensitive and gives 0 when missing. For "ab<x>LYR</y>": A=3,
+        ' B=9, Mid(page, 6, 3) = "LYR".
+        Dim B As Integer = InStr(A + Len(startM) + 1, page, endM, CompareMethod.Text)
+
+        Call LogExtra("Downloaded page and result is  i1: " & A & "; i2: " & B)
+        If A <= 0 Or B <= 0 Then Return ""
+        If Debugger.IsAttached Then
+            Return Mid(page, A + Len(startM), B - A - Len(startM))
+        Else
+            Try
+                Return Mid(page, A + Len(startM), B - A - Len(startM))
+            Catch ex As Exception
+                Return ""
+            End Try
+        End If
+
+    End Function
+
+    Public Function StripTags(ByVal HTML As String) As String
+        If HTML Is Nothing Then
+            Return ""
+        End If
+        'Strip out the script elements.
+        HTML = Regex.Replace(HTML, "<script.*?</script>", "", _
+            RegexOptions.IgnoreCase)
+        'Replace all tags with a space. Otherwise, the output from
+        '<p>This</p><h1>Test</h1>
+        'would return
+        'ThisTest
+        'rather than
+        'This Test
+        Dim Stripped As String = Regex.Replace(HTML, "<[^>]*>", "")
+        Return Stripped
+
+    End Function
+
+
+End Module

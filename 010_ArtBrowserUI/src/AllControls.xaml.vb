@@ -1,0 +1,5 @@
+Imports System.Windows.Controls
+
+Public Partial Class AllControls : Inherits UserControl
+
+End Class
