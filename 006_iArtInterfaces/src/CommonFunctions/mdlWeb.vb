@@ -52,7 +52,7 @@ Public Module mdlWeb
         If File.Exists(Name) Then
             sr2 = New FileStream(Name, FileMode.Open, FileAccess.Read)
             FileSize = sr2.Length
-            ReDim foo(FileSize)
+            ReDim foo(FileSize - 1)
             sr2.Read(foo, 0, FileSize)
             Return foo
         Else

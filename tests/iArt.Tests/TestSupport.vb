@@ -1,0 +1,77 @@
+Imports System.IO
+Imports System.Net
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' What the tests share: the repository's bin folder, the web stand-in as the web proxy, a
+''' library export in a music folder made for the test, and a closer for the dialogs that a job
+''' opens.
+''' </summary>
+Public Module TestSupport
+    Public ReadOnly RepoRoot As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."))
+    Public ReadOnly RepoBin As String = Path.Combine(RepoRoot, "bin")
+    Private Const WebPort As Integer = 8643
+    Private WebServer As Process
+
+    Public Function NewFolder() As String
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "iArtTest" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Folder)
+        Return Folder
+    End Function
+
+    ''' <summary>
+    ''' Starts the web stand-in once and makes it the proxy of every web call of this process.
+    ''' </summary>
+    Public Sub UseWebStandIn()
+        If WebServer Is Nothing Then
+            WebServer = Process.Start(New ProcessStartInfo(Path.Combine(RepoBin, "WebStandIn.exe"), WebPort.ToString) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() WebServer.Kill()
+            WebServer.StandardOutput.ReadLine()
+        End If
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & WebPort)
+    End Sub
+
+    ''' <summary>
+    ''' Lays the export where the iTunes stand-in and clsiTunesXML look for it, and gives its folder.
+    ''' </summary>
+    Public Function UseLibrary(Optional ByVal Export As String = Nothing) As String
+        Dim Music As String = NewFolder()
+        Directory.CreateDirectory(Path.Combine(Music, "iTunes"))
+        Dim ExportFile As String = Path.Combine(Music, "iTunes", "iTunes Music Library.xml")
+        If Export Is Nothing Then
+            File.Copy(Path.Combine(RepoRoot, "sample", "iTunes", "iTunes Music Library.xml"), ExportFile)
+        Else
+            File.WriteAllText(ExportFile, Export)
+        End If
+        Environment.SetEnvironmentVariable("XDG_MUSIC_DIR", Music)
+        Return Music
+    End Function
+
+    ''' <summary>
+    ''' Runs Job; each dialog that it opens is handed to Answer (when given), then closed. Gives
+    ''' back each dialog's title and texts.
+    ''' </summary>
+    Public Function WithDialogs(ByVal Job As Action, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
+        Dim Seen As New List(Of String)
+        Dim Before As New List(Of Form)(Application.OpenForms.Cast(Of Form))
+        Dim Watcher As New Timer With {.Interval = 300}
+        AddHandler Watcher.Tick,
+            Sub()
+                For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToList()
+                    If Before.Contains(Dialog) Or Not Dialog.Visible Then Continue For
+                    Before.Add(Dialog)
+                    Seen.Add(Dialog.Text & ": " & String.Join(" ", Dialog.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                    If Answer IsNot Nothing Then Answer(Dialog)
+                    If Not Dialog.IsDisposed Then Dialog.Close()
+                Next
+            End Sub
+        Watcher.Start()
+        Try
+            Job()
+        Finally
+            Watcher.Dispose()
+        End Try
+        Return Seen
+    End Function
+End Module
