@@ -20,7 +20,7 @@ Public Class FilterMetroLyrics
         Dim dwParam As New mdlCommon.downloadParamaters()
         dwParam.useEncoder = System.Text.Encoding.UTF8
         dwParam.useSpecialEncoding = True
-        Dim pageText As String = GetPage(pageURL)
+        Dim pageText As String = GetPage(pageURL, dwParam)
         mdlCommon.LogExtra("Advanced filter replace to page : " & pageURL)
         ' Line breaks are kept here, unlike in the other filters.
         pageText = mdlCommon.GetInBetween(pageText, "id=""lyrics"">", "</div>", True)
