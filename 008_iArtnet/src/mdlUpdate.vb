@@ -17,7 +17,7 @@ Friend Module mdlUpdate
             GetUpdatesFile = cl.DownloadData(url)
             Dim s As String = Text.Encoding.ASCII.GetString(GetUpdatesFile)
 
-            If InStr(s, "Valid", vbTextCompare) >= 0 And InStr(s, iArt.net.LicenseSerial, vbTextCompare) >= 0 Then
+            If InStr(s, "Valid", vbTextCompare) > 0 And InStr(s, iArt.net.LicenseSerial, vbTextCompare) > 0 Then
                 OK = True
             Else
                 OK = False

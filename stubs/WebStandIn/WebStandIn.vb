@@ -12,7 +12,7 @@ Imports System.Web
 
 Module WebStandIn
     Private Class Album
-        Public Title, Artist, Year As String
+        Public Title, Artist, Year, Sizes As String
         Public Tracks() As String
     End Class
 
@@ -28,7 +28,7 @@ Module WebStandIn
     Sub Main(ByVal Args() As String)
         For Each Line As String In File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "catalogue.txt"))
             Dim Fields() As String = Line.Split(ControlChars.Tab)
-            If Fields(0) = "A" Then Albums.Add(New Album With {.Title = Fields(1), .Artist = Fields(2), .Year = Fields(3), .Tracks = Fields(4).Split("|"c)})
+            If Fields(0) = "A" Then Albums.Add(New Album With {.Title = Fields(1), .Artist = Fields(2), .Year = Fields(3), .Tracks = Fields(4).Split("|"c), .Sizes = If(Fields.Length > 5, Fields(5), "SML")})
             If Fields(0) = "L" Then Songs.Add(New Song With {.Id = Fields(1), .Artist = Fields(2), .Name = Fields(3), .Lines = Fields(4).Split("|"c)})
         Next
         Dim Port As String = If(Args.Length > 0, Args(0), "8642")
@@ -146,7 +146,7 @@ Module WebStandIn
             Dim Id As Integer = Albums.IndexOf(Result)
             Xml.Append("<Item><ASIN>B00000" & Id & "</ASIN><DetailPageURL>http://www.amazon.com/dp/B00000" & Id & "</DetailPageURL>")
             For Each Size As String In New String() {"Small", "Medium", "Large"}
-                Xml.Append("<" & Size & "Image><URL>http://images.amazon.com/images/" & Id & "." & Size(0) & ".jpg</URL></" & Size & "Image>")
+                If Result.Sizes.Contains(Size(0)) Then Xml.Append("<" & Size & "Image><URL>http://images.amazon.com/images/" & Id & "." & Size(0) & ".jpg</URL></" & Size & "Image>")
             Next
             Xml.Append("<ItemAttributes><Artist>" & Encode(Result.Artist) & "</Artist><ReleaseDate>" & Result.Year & "-01-01</ReleaseDate><Title>" & Encode(Result.Title) & "</Title></ItemAttributes><Tracks><Disc Number=""1"">")
             For Each Track As String In Result.Tracks

@@ -11,7 +11,7 @@ Imports System.Net
 Public Module TestSupport
     Public ReadOnly RepoRoot As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."))
     Public ReadOnly RepoBin As String = Path.Combine(RepoRoot, "bin")
-    Private Const WebPort As Integer = 8643
+    Private WebPort As Integer
     Private WebServer As Process
 
     Public Function NewFolder() As String
@@ -25,8 +25,13 @@ Public Module TestSupport
     ''' </summary>
     Public Sub UseWebStandIn()
         If WebServer Is Nothing Then
-            WebServer = Process.Start(New ProcessStartInfo(Path.Combine(RepoBin, "WebStandIn.exe"), WebPort.ToString) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() WebServer.Kill()
+            Dim FreePort As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            FreePort.Start()
+            WebPort = CType(FreePort.LocalEndpoint, IPEndPoint).Port
+            FreePort.Stop()
+            ' The shell ends the stand-in when this process ends and so closes its input.
+            Dim Command As String = "mono '" & Path.Combine(RepoBin, "WebStandIn.exe") & "' " & WebPort & " & read Line; kill $!"
+            WebServer = Process.Start(New ProcessStartInfo("sh", "-c """ & Command & """") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
             WebServer.StandardOutput.ReadLine()
         End If
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & WebPort)

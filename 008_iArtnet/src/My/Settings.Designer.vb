@@ -58,7 +58,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("True")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")> _
         Public Property FixAlbum() As Boolean
             Get
                 Return CType(Me("FixAlbum"), Boolean)
