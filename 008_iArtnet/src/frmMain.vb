@@ -41,11 +41,11 @@ Public Class frmMain
     ''' Art plug-ins are listed only when they accept this version of iArt.
     ''' </summary>
     Private Sub LoadPlugins()
-        For Each Plugin As PluginServices.AvailablePlugin In PluginServices.FindPlugins(Application.StartupPath, GetType(IPlugin).FullName)
+        For Each Plugin As PluginServices.AvailablePlugin In PluginServices.FindPlugins(GetMyPath(), GetType(IPlugin).FullName)
             Dim ArtPlugin As IPlugin = CType(PluginServices.CreateInstance(Plugin), IPlugin)
             If ArtPlugin.GetCompatibility(Application.ProductVersion) Then cmbArtPlugins.Items.Add(ArtPlugin)
         Next
-        For Each Plugin As PluginServices.AvailablePlugin In PluginServices.FindPlugins(Application.StartupPath, GetType(ILyricsPlugin).FullName)
+        For Each Plugin As PluginServices.AvailablePlugin In PluginServices.FindPlugins(GetMyPath(), GetType(ILyricsPlugin).FullName)
             cmbLyricsPlugins.Items.Add(PluginServices.CreateInstance(Plugin))
         Next
         If cmbArtPlugins.Items.Count > 0 Then cmbArtPlugins.SelectedIndex = 0
@@ -149,8 +149,8 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Writes the chosen result to the album file (the track file for the album-less entry) and
-    ''' applies it to the tracks. SkipAlways writes an album file that marks the album as skipped.
+    ''' Writes the chosen result to the album file and applies it to the album's tracks; for the
+    ''' album-less entry, to the chosen track through its track file. SkipAlways writes an album file that marks the album as skipped.
     ''' </summary>
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
         Dim Album As SingleAlbum = SelectedAlbum()
@@ -160,8 +160,10 @@ Public Class frmMain
         End If
         Dim Result As AlbumType = CType(lstResults.SelectedItem, AlbumType)
         Dim AlbumFile As String
+        Dim TrackName As String = ""
         If Album.Album = "" Then
-            AlbumFile = GetTrackFile(Album.Artist, CurrentTrackName())
+            TrackName = CurrentTrackName()
+            AlbumFile = GetTrackFile(Album.Artist, TrackName)
         Else
             AlbumFile = GetAlbumFile(Album.Artist, Album.Album)
         End If
@@ -177,7 +179,7 @@ Public Class frmMain
         End If
 
         lstLog.Items.Clear()
-        SaveInformation(AlbumFile, Album.Album, Album.Artist, CurrentTrackName(), AddressOf AddResult)
+        SaveInformation(AlbumFile, Album.Album, Album.Artist, TrackName, AddressOf AddResult)
         DeleteInCache(Album)
         ImageIndexer.ResetStatus(Album.Artist, Album.Album)
         ShowArt(Album)

@@ -11,10 +11,10 @@ Public Module mdlMain
     Private ReadOnly LogLock As New Object
 
     ''' <summary>
-    ''' The program's folder, ending in a separator.
+    ''' The program's folder, where iArt.net.exe lies, ending in a separator.
     ''' </summary>
     Public Function GetMyPath() As String
-        Return Application.StartupPath & IO.Path.DirectorySeparatorChar
+        Return IO.Path.GetDirectoryName(GetType(mdlMain).Assembly.Location) & IO.Path.DirectorySeparatorChar
     End Function
 
     Public Sub LogNow(ByVal Text As String)

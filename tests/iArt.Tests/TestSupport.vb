@@ -1,8 +1,6 @@
 Imports System.IO
 Imports System.Net
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' What the tests share: the repository's bin folder, the web stand-in as the web proxy, a
 ''' library export in a music folder made for the test, and a closer for the dialogs that a job
@@ -12,7 +10,19 @@ Public Module TestSupport
     Public ReadOnly RepoRoot As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."))
     Public ReadOnly RepoBin As String = Path.Combine(RepoRoot, "bin")
     Private WebPort As Integer
+    Private ReadOnly WinFormsStarted As Boolean = StartWinForms()
     Private WebServer As Process
+
+    ''' <summary>
+    ''' Mono's WinForms posts the quit of Application.Exit (which iArt.net's QuitProgram calls) to
+    ''' the thread that first used it. Started here on a thread of its own, no test's dialog gets it.
+    ''' </summary>
+    Private Function StartWinForms() As Boolean
+        Dim Starter As New Threading.Thread(Sub() Application.DoEvents())
+        Starter.Start()
+        Starter.Join()
+        Return True
+    End Function
 
     Public Function NewFolder() As String
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "iArtTest" & Guid.NewGuid().ToString("N"))
@@ -67,7 +77,11 @@ Public Module TestSupport
                     If Before.Contains(Dialog) Or Not Dialog.Visible Then Continue For
                     Before.Add(Dialog)
                     Seen.Add(Dialog.Text & ": " & String.Join(" ", Dialog.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                    If Answer IsNot Nothing Then Answer(Dialog)
+                    Try
+                        If Answer IsNot Nothing Then Answer(Dialog)
+                    Catch ex As Exception
+                        Seen.Add(ex.ToString)
+                    End Try
                     If Not Dialog.IsDisposed Then Dialog.Close()
                 Next
             End Sub
