@@ -107,8 +107,8 @@ Module WebStandIn
     End Function
 
     ''' <summary>
-    ''' A song's lines joined for a page; with Numeric, every character past plain letters is
-    ''' written as a decimal character reference.
+    ''' A song's lines joined for a page, as plain text; with Numeric, every character past plain
+    ''' letters is written as a decimal character reference.
     ''' </summary>
     Private Function Joined(ByVal Found As Song, ByVal Separator As String, Optional ByVal Numeric As Boolean = False) As String
         Dim Text As String = String.Join(ControlChars.Lf, Found.Lines)
@@ -119,7 +119,7 @@ Module WebStandIn
             ElseIf Numeric And Not (Char.IsLetterOrDigit(C) Or C = " "c) Then
                 Page.Append("&#" & AscW(C) & ";")
             Else
-                Page.Append(Encode(C))
+                Page.Append(C)
             End If
         Next
         Return Page.ToString
