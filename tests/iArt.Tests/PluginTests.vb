@@ -44,6 +44,37 @@ Public Class PluginTests
         Assert.StartsWith("Amazon Access unavailable", Albums.Single().Name)
     End Sub
 
+    <Fact>
+    Public Sub AmazonShowsTheErrorDialogForAnAnswerThatIsNotXml()
+        Dim Page As New System.Net.HttpListener
+        Page.Prefixes.Add("http://*:8649/")
+        Page.Start()
+        Dim Answer As New Threading.Thread(Sub()
+                                               Dim Context As System.Net.HttpListenerContext = Page.GetContext()
+                                               Dim Body() As Byte = Text.Encoding.UTF8.GetBytes("<html><body>Service unavailable</html>")
+                                               Context.Response.OutputStream.Write(Body, 0, Body.Length)
+                                               Context.Response.Close()
+                                           End Sub)
+        Answer.Start()
+        System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("http://127.0.0.1:8649")
+        Try
+            Dim Albums() As AlbumType = Nothing
+            Dim Dialogs As List(Of String) = WithDialogs(
+                Sub()
+                    Try
+                        Call New clsAmazon().GetSongDetails(True, "Mara Quinn", "City Echoes", "", Albums, Sub(s)
+                                                                                                     End Sub)
+                    Catch ex As ComponentModel.Win32Exception
+                        ' No browser here to open the failing request in.
+                    End Try
+                End Sub)
+            Assert.Contains("There was an error with the XML parsing", Dialogs.Single())
+        Finally
+            Page.Close()
+            UseWebStandIn()
+        End Try
+    End Sub
+
     Private Function GetLyrics(ByVal Plugin As iArt.Interfaces.ILyricsPlugin, ByVal Artist As String, ByVal Song As String) As String
         Dim Found As String = Nothing
         Plugin.GetLyrics(False, Artist, Song, 0, Sub(s)
