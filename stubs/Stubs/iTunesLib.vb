@@ -56,14 +56,21 @@ Namespace iTunesLib
         End Function
     End Class
 
-    Public Class IITTrackCollection
-        Inherits List(Of IITTrack)
+    ''' <summary>
+    ''' A list whose items are counted from 1, as the type library's collections are.
+    ''' </summary>
+    Public Class ITCollection(Of T)
+        Inherits List(Of T)
 
-        Default Public Shadows ReadOnly Property Item(ByVal Index As Integer) As IITTrack
+        Default Public Shadows ReadOnly Property Item(ByVal Index As Integer) As T
             Get
                 Return MyBase.Item(Index - 1)
             End Get
         End Property
+    End Class
+
+    Public Class IITTrackCollection
+        Inherits ITCollection(Of IITTrack)
     End Class
 
     Public Class IITTrack
@@ -87,13 +94,7 @@ Namespace iTunesLib
     End Class
 
     Public Class IITArtworkCollection
-        Inherits List(Of IITArtwork)
-
-        Default Public Shadows ReadOnly Property Item(ByVal Index As Integer) As IITArtwork
-            Get
-                Return MyBase.Item(Index - 1)
-            End Get
-        End Property
+        Inherits ITCollection(Of IITArtwork)
     End Class
 
     Public Class IITArtwork

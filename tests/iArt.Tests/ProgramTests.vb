@@ -157,7 +157,7 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub LyricsArriveReflowedInTheLyricsBox()
+    Public Sub LyricsArriveReflowedInTheLyricsBoxAndAboutShows()
         UseWebStandIn()
         Using Main As frmMain = StartMain()
             SelectAlbum(Main, "Northern Lights;The Aurora Band")
@@ -165,6 +165,9 @@ Public Class ProgramTests
             Main.btnLyrics.PerformClick()
             Assert.Equal("The night is long and I'm still awake" & vbCrLf & "I don't know where the morning went" & vbCrLf & vbCrLf &
                          "The stars are cold, the road is white" & vbCrLf & "And you're the only light tonight.", Main.txtLyrics.Text)
+
+            Main.cmbLyricsPlugins.SelectedIndex = Main.cmbLyricsPlugins.FindStringExact("Lyrc")
+            Assert.StartsWith("Lyrc.com.ar Plugin", WithDialogs(Sub() Main.btnAbout.PerformClick()).Single())
         End Using
     End Sub
 
