@@ -21,15 +21,13 @@ Public Class frmMain
         SetStatus("Reading the iTunes library...")
         Dim Library As New clsiTunesXML
         Library.LoadITLibrary()
-        Dim Albums As New List(Of SingleAlbum)
+        ' One entry for each artist and album, told apart in any case as Option Compare Text does.
+        Dim Albums As New Dictionary(Of String, SingleAlbum)(StringComparer.CurrentCultureIgnoreCase)
         For Each Track As iTunesXML.TrackT In Library.Tracks
-            Dim Artist As String = Track.Artist & ""
-            Dim AlbumName As String = Track.Album & ""
-            If Not Albums.Exists(Function(a) a.Artist = Artist And a.Album = AlbumName) Then
-                Albums.Add(New SingleAlbum With {.Artist = Artist, .Album = AlbumName, .Genre = Track.Genre})
-            End If
+            Dim Album As New SingleAlbum With {.Artist = Track.Artist & "", .Album = Track.Album & "", .Genre = Track.Genre}
+            If Not Albums.ContainsKey(Album.Artist & vbNullChar & Album.Album) Then Albums.Add(Album.Artist & vbNullChar & Album.Album, Album)
         Next
-        Dim Sorted() As SingleAlbum = Albums.ToArray()
+        Dim Sorted() As SingleAlbum = Albums.Values.ToArray()
         Array.Sort(Sorted, New clsListSort)
         lstAlbums.Items.AddRange(Sorted)
 
@@ -120,10 +118,11 @@ Public Class frmMain
         End If
         lstResults.Items.Clear()
         Dim Results() As AlbumType = Nothing
+        Dim TrackName As String = CurrentTrackName()
         Dim SearchAlbum As String = Album.Album
-        If SearchAlbum = "" Then SearchAlbum = CurrentTrackName()
+        If SearchAlbum = "" Then SearchAlbum = TrackName
         Try
-            Dim ErrorNumber As Integer = Plugin.GetSongDetails(True, Album.Artist, SearchAlbum, CurrentTrackName(), Results, AddressOf SetStatus)
+            Dim ErrorNumber As Integer = Plugin.GetSongDetails(True, Album.Artist, SearchAlbum, TrackName, Results, AddressOf SetStatus)
             If ErrorNumber <> 0 Then
                 SetStatus(Plugin.GetErrorDetails(ErrorNumber))
                 Exit Sub
@@ -140,7 +139,7 @@ Public Class frmMain
         End If
         SetStatus(lstResults.Items.Count & " results")
         lstResults.Items.Add(New AlbumType("SkipAlways", True))
-        Dim Best As AlbumType = ChooseAlbum(Album.Album, CurrentTrackName(), lstResults.Items)
+        Dim Best As AlbumType = ChooseAlbum(Album.Album, TrackName, lstResults.Items)
         If Best.Name <> "" Then lstResults.SelectedItem = Best
     End Sub
 
@@ -150,7 +149,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' Writes the chosen result to the album file and applies it to the album's tracks; for the
-    ''' album-less entry, to the chosen track through its track file. SkipAlways writes an album file that marks the album as skipped.
+    ''' album-less entry, to the chosen track through its track file. SkipAlways writes an album
+    ''' file that marks the album as skipped.
     ''' </summary>
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
         Dim Album As SingleAlbum = SelectedAlbum()
