@@ -29,10 +29,6 @@ Public Class ProgramTests
         Assert.True(Main.lstAlbums.SelectedIndex >= 0, Album & " is not listed")
     End Sub
 
-    Private Function Tracks(ByVal Album As String) As List(Of IITTrack)
-        Return CurrentPlaylist.Search(Album, ITPlaylistSearchField.ITPlaylistSearchFieldAlbums).ToList()
-    End Function
-
     Private Function Results(ByVal Main As frmMain) As String()
         Return Main.lstResults.Items.Cast(Of AlbumType).Select(Function(a) a.Name).ToArray()
     End Function

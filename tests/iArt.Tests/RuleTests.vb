@@ -23,10 +23,6 @@ Public Class RuleTests
         Reports.Add(Status)
     End Sub
 
-    Private Function Tracks(ByVal Album As String) As List(Of IITTrack)
-        Return CurrentPlaylist.Search(Album, ITPlaylistSearchField.ITPlaylistSearchFieldAlbums).ToList()
-    End Function
-
     Private Function AlbumFileWithPicture(ByVal AlbumName As String) As String
         Dim Folder As String = NewFolder()
         Dim Random As New Random(1)

@@ -64,6 +64,13 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
+    ''' The tracks of the iTunes stand-in whose album holds the text.
+    ''' </summary>
+    Public Function Tracks(ByVal Album As String) As List(Of iTunesLib.IITTrack)
+        Return iArt.net.CurrentPlaylist.Search(Album, iTunesLib.ITPlaylistSearchField.ITPlaylistSearchFieldAlbums).ToList()
+    End Function
+
+    ''' <summary>
     ''' Runs Job; each dialog that it opens is handed to Answer (when given), then closed. Gives
     ''' back each dialog's title and texts.
     ''' </summary>
