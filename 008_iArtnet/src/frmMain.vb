@@ -205,7 +205,8 @@ Public Class frmMain
     End Sub
 
     Private Sub ShowLyrics(ByVal Artist As String, ByVal Song As String, ByVal Lyrics As String, ByVal MetaInfo As String)
-        If Lyrics = "" Then
+        ' A plug-in marks a page that holds no lyrics with the "[Error]" prefix.
+        If Lyrics = "" Or Lyrics.StartsWith("[Error]") Then
             txtLyrics.Text = "No lyrics were found for this track."
         Else
             txtLyrics.Text = ReflowLyrics(Lyrics)

@@ -14,8 +14,10 @@ Public Class frmUpdate
     ''' the updater look for it.
     ''' </summary>
     Public Sub DownloadPackage(ByVal Package As PackageType)
-        Dim PackageFile As String = IO.Path.Combine(GetUpdatesPath(), "update" & IO.Path.GetFileName(New Uri(Package.URL).LocalPath))
+        ' The list names a package relative to its own folder on the update server.
+        Dim Address As New Uri(New Uri("http://updates.example/iArt/"), Package.URL)
+        Dim PackageFile As String = IO.Path.Combine(GetUpdatesPath(), "update" & IO.Path.GetFileName(Address.LocalPath))
         If IO.File.Exists(PackageFile) Then IO.File.Delete(PackageFile)
-        Call New frmDownload().Download(Package.URL, PackageFile)
+        Call New frmDownload().Download(Address.AbsoluteUri, PackageFile)
     End Sub
 End Class

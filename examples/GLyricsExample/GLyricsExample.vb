@@ -10,7 +10,12 @@ Module GLyricsExample
         End If
         For Each Filter As AdvLyrics In New AdvLyrics() {New FilterAskLyrics, New FilterLyricsFreak, New FilterLyricsMode, New FilterMetroLyrics}
             If Args(0).Contains(Filter.getSiteBase()) Then
-                Console.WriteLine(Filter.GetLyricsInPage(Args(0)))
+                Try
+                    Console.WriteLine(Filter.GetLyricsInPage(Args(0)))
+                Catch ex As Exception
+                    Console.WriteLine(ex.Message)
+                    Return 1
+                End Try
                 Return 0
             End If
         Next

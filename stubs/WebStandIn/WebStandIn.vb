@@ -2,7 +2,7 @@
 ' there is no network here. Programs reach it as their web proxy (http_proxy=http://127.0.0.1:PORT),
 ' so each request names the whole URL asked. It answers from catalogue.txt: the store's album
 ' search and its cover pictures, four lyrics sites and LyricWiki, Lyrc, and the update server,
-' which refuses every licence.
+' which refuses every licence and serves any other file under its iArt folder as a package.
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
@@ -90,6 +90,8 @@ Module WebStandIn
             Reply(Response, "<html><body><h1>" & Encode(ById.Name) & "</h1><a href=""/?i=print_lyrics&id=" & ById.Id & """>Print</a></body></html>")
         ElseIf ById IsNot Nothing And Host.EndsWith("metrolyrics.com") Then
             Reply(Response, "<html><head><meta charset=""utf-8""></head><body><div id=""lyrics"">" & Joined(ById, "<br>" & vbLf, True) & vbLf & "<noscript>Enable scripts</noscript></div></body></html>")
+        ElseIf Host = "updates.example" And Url.AbsolutePath.StartsWith("/iArt/") And Url.AbsolutePath <> "/iArt/iArtUpdates.php" Then
+            Reply(Response, Package(Uri.UnescapeDataString(Path.GetFileName(Url.AbsolutePath))), "application/zip")
         ElseIf Host = "updates.example" Then
             Reply(Response, "REFUSED" & vbLf & "This licence is not registered.")
         Else
@@ -177,6 +179,18 @@ Module WebStandIn
                   "&songname=" & HttpUtility.UrlEncode(Suggested.Name) & """>" & Encode(Suggested.Name) & "</a></body></html>")
         End If
     End Sub
+
+    ''' <summary>
+    ''' An update package: a zip archive holding one text file that names the package asked for.
+    ''' </summary>
+    Private Function Package(ByVal Name As String) As Byte()
+        Using Archive As New MemoryStream
+            Using Zip As New Compression.ZipArchive(Archive, Compression.ZipArchiveMode.Create), Writer As New StreamWriter(Zip.CreateEntry(Name & ".txt").Open())
+                Writer.Write("Update package " & Name)
+            End Using
+            Return Archive.ToArray()
+        End Using
+    End Function
 
     Private Function DrawCover(ByVal Title As String, ByVal Size As Integer) As Byte()
         Using Cover As New Bitmap(Size, Size), Drawing As Graphics = Graphics.FromImage(Cover), Picture As New MemoryStream

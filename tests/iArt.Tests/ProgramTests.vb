@@ -161,6 +161,9 @@ Public Class ProgramTests
             Main.btnLyrics.PerformClick()
             Assert.Equal("The night is long and I'm still awake" & vbCrLf & "I don't know where the morning went" & vbCrLf & vbCrLf &
                          "The stars are cold, the road is white" & vbCrLf & "And you're the only light tonight.", Main.txtLyrics.Text)
+            Main.lstTracks.SelectedIndex = Main.lstTracks.FindStringExact("Ice Road")
+            Main.btnLyrics.PerformClick()
+            Assert.Equal("No lyrics were found for this track.", Main.txtLyrics.Text)
 
             Main.cmbLyricsPlugins.SelectedIndex = Main.cmbLyricsPlugins.FindStringExact("Lyrc")
             Assert.StartsWith("Lyrc.com.ar Plugin", WithDialogs(Sub() Main.btnAbout.PerformClick()).Single())

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.IO.Compression
 Imports System.Reflection
 Imports iTunesLib
 Imports iArt.net
@@ -137,10 +138,13 @@ Public Class RuleTests
         Assert.All(Tracks("Summer Hits 2005"), Sub(t) Assert.Equal(1, t.Artwork.Count))
     End Sub
 
+    Private Function Call_(ByVal Name As String, ByVal Args As Object()) As Object
+        Dim Update As Type = GetType(frmMain).Assembly.GetType("iArt.net.mdlUpdate")
+        Return Update.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Args)
+    End Function
+
     <Fact>
     Public Sub BehindTheLicenceUpdatesCompareVersionsAndReadTheList()
-        Dim Update As Type = GetType(frmMain).Assembly.GetType("iArt.net.mdlUpdate")
-        Dim Call_ = Function(Name As String, Args As Object()) Update.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Args)
         Assert.True(CBool(Call_("IsHigherVersion", {"3.5.0.0", "3.5.0.1"})))
         Assert.True(CBool(Call_("IsHigherVersion", {"3.5", "3.10"})))
         Assert.False(CBool(Call_("IsHigherVersion", {"1.5.3.0", "1.5.3.0"})))
@@ -149,5 +153,23 @@ Public Class RuleTests
         Dim Packages = CType(Call_("ParseFile", {New String() {"// components", "", "iArtProgram:99.0.0.0:iArt.rar", "iArtProgram:0.0.0.1:old.rar",
                                                                 "LyricWiki Plugin:1.6.0.0:LyricWiki.rar", "a line without fields"}}), List(Of PackageType))
         Assert.Equal({"iArt Main Program=iArt.rar", "New: LyricWiki Plugin=LyricWiki.rar"}, Packages.Select(Function(p) p.Name & "=" & p.URL))
+    End Sub
+
+    <Fact>
+    Public Sub BehindTheLicenceListedPackagesAreDownloadedIntoTheUpdatesFolder()
+        UseWebStandIn()
+        Dim Updates As String = GetUpdatesPath()
+        For Each Old As String In Directory.GetFiles(Updates, "update*")
+            File.Delete(Old)
+        Next
+        For Each Package As PackageType In CType(Call_("ParseFile", {New String() {"iArtProgram:99.0.0.0:iArt.rar", "Lyrc:9.0.0.0:plugins/Lyrc.rar"}}), List(Of PackageType))
+            Call New frmUpdate().DownloadPackage(Package)
+        Next
+        For Each Package As String In {"iArt.rar", "Lyrc.rar"}
+            Using Archive As New ZipArchive(File.OpenRead(Path.Combine(Updates, "update" & Package)))
+                Assert.Equal(Package & ".txt", Archive.Entries.Single().Name)
+            End Using
+        Next
+        Assert.Equal(2, Directory.GetFiles(Updates, "update*").Length)
     End Sub
 End Class
