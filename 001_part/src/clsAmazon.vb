@@ -288,9 +288,9 @@ Public Class clsAmazon
                                     Dim l, m As Integer
                                     l = 0
 
-                                    ' Every disc appends its tracks to Tracks, but TrackCount is
-                                    ' overwritten per disc. Discs of 10 and 12 tracks give 22
-                                    ' entries and a TrackCount of 12.
+                                    ' Every disc appends its tracks to Tracks, and TrackCount
+                                    ' counts them all. Discs of 10 and 12 tracks give 22 entries
+                                    ' and a TrackCount of 22.
                                     For l = 0 To TargetNode.ChildNodes.Count - 1
                                         lNode = TargetNode.ChildNodes(l)
 
@@ -300,7 +300,7 @@ Public Class clsAmazon
                                             For m = 0 To lNode.ChildNodes.Count - 1
                                                 Albums(SongDet).Tracks.Add(lNode.ChildNodes(m).InnerText)
                                             Next
-                                            Albums(SongDet).TrackCount = lNode.ChildNodes.Count
+                                            Albums(SongDet).TrackCount = Albums(SongDet).Tracks.Count
 
 
                                         End If
@@ -349,8 +349,11 @@ Public Class clsAmazon
                         End If
 
                         ' Items with no image at all do not advance SongDet, so the next item
-                        ' writes into the same slot.
+                        ' writes into the same slot, once the skipped item's artists and tracks
+                        ' are cleared from it.
                         If Albums(SongDet).ImageSmall = "" And Albums(SongDet).ImageMed = "" And Albums(SongDet).Image = "" Then
+                            Albums(SongDet).Artist.Clear()
+                            Albums(SongDet).Tracks.Clear()
                             Continue For
                         End If
 

@@ -58,13 +58,15 @@ Public Class frmUpdating
                 k += 1
                 strFileName = Path.Combine(Application.StartupPath, Dir(Path.Combine(Application.StartupPath, "update*"), 0)) 'vbNormal
                 objLoader = New Decompressor(strFileName)
-                objLoader.UnPackAll(Application.StartupPath)
+                If objLoader.UnPackAll(Application.StartupPath) = False Then
+                    Throw New Exception("Could not extract " & Path.GetFileName(strFileName))
+                End If
                 objLoader = Nothing
                 Kill(strFileName)
             Loop
 
         Catch ex As Exception
-
+            MessageBox.Show("iArt could not be updated fully. Please reinstall iArt from http://www.softwarevendor.example" & vbCrLf & vbCrLf & ex.Message, "iArt Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' This runs even when unpacking throws, so the main program is restarted either way.
             Application.DoEvents()

@@ -102,6 +102,7 @@ Partial Public Class frmUpdating
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show("iArt could not be updated fully. Please reinstall iArt from http://www.softwarevendor.example" & vbCrLf & vbCrLf & ex.Message, "iArt Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Application.DoEvents()
             StartIart()

@@ -119,8 +119,8 @@ Public Module mdlCommon
         Dim TagEnd As Integer
         TagStart = InStr(Line, TStart, CompareMethod.Text)
         ' Both markers match case-insensitively. For example, "<b>Hi</b>" with "<b>" and "</b>"
-        ' gives TagStart 1 and TagEnd 6, and returns "Hi".
-        TagEnd = InStr(TagStart + Len(TStart) + 1, Line, TEnd, CompareMethod.Text)
+        ' gives TagStart 1 and TagEnd 6, and returns "Hi"; "<b></b>" gives "".
+        TagEnd = InStr(TagStart + Len(TStart), Line, TEnd, CompareMethod.Text)
         If TagStart = 0 Or TagEnd = 0 Then
             GetBetween = ""
         Else

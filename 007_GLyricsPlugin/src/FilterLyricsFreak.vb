@@ -5,8 +5,9 @@ Public Class FilterLyricsFreak
     Implements AdvLyrics
 
     Private Function replacer(ByVal m As Match) As String
-        ' The digit string converts to Integer for ChrW, and codes above 65535 throw.
-        Return ChrW((m.Groups(1).Value))
+        ' The number is a Unicode code point; one above 65535 takes a surrogate pair.
+        Dim Code As Integer = CInt(m.Groups(1).Value)
+        Return If(Code > &HFFFF, Char.ConvertFromUtf32(Code), ChrW(Code))
     End Function
 
     Public Function GetLyricsInPage(ByVal pageURL As String) As String Implements AdvLyrics.GetLyricsInPage

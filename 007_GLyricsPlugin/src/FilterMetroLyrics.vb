@@ -4,9 +4,10 @@ Public Class FilterMetroLyrics
     Implements AdvLyrics
 
     Private Function replacer(ByVal m As Match) As String
-        ' Chr maps 128–255 through the system ANSI code page rather than as Unicode code points,
-        ' unlike ChrW.
-        Return Chr(Integer.Parse(m.Groups(1).Value))
+        ' The number is a Unicode code point, so "&#8217;" gives a typographic apostrophe; one
+        ' above 65535 takes a surrogate pair.
+        Dim Code As Integer = Integer.Parse(m.Groups(1).Value)
+        Return If(Code > &HFFFF, Char.ConvertFromUtf32(Code), ChrW(Code))
     End Function
 
     Private Function replaceHashStyle(ByVal Input As String) As String

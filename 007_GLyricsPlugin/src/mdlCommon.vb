@@ -94,7 +94,7 @@ Module mdlCommon
         Dim A As Integer = InStr(page, startM, CompareMethod.Text)
         ' InStr is 1-based, case-insensitive and gives 0 when missing. For "ab<x>LYR</y>": A=3,
         ' B=9, Mid(page, 6, 3) = "LYR".
-        Dim B As Integer = InStr(A + Len(startM) + 1, page, endM, CompareMethod.Text)
+        Dim B As Integer = InStr(A + Len(startM), page, endM, CompareMethod.Text)
 
         Call LogExtra("Downloaded page and result is  i1: " & A & "; i2: " & B)
         If A <= 0 Or B <= 0 Then Return ""

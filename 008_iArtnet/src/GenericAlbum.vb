@@ -252,11 +252,11 @@ Public Module GenericAlbum
 
             AddAlbumArt(mysearch, AlbumPicLocation, OriginalArtist, OriginalAlbum, SingleTrackName, ErrorLine, CB)
 
+            CB(OriginalArtist, OriginalAlbum, SingleTrackName, "Success!", True)
+
 nextiTunes:
 
             ErrorLine &= "14"
-
-            CB(OriginalArtist, OriginalAlbum, SingleTrackName, "Success!", True)
 
         Catch ex As Exception
             ErrorLog(ex.ToString & vbNewLine & ErrorLine)
@@ -290,7 +290,7 @@ nextiTunes:
 
         Try
 
-            If aTrack.Artwork.Count > 0 Then Exit Sub
+            If aTrack.Artwork.Count > 0 And Not My.Settings.AlbumReplace Then Exit Sub
 
             If My.Settings.AlbumReplace Then
 
@@ -300,11 +300,9 @@ nextiTunes:
                         LogNow("Deleting Existing Artwork")
                         aTrack.Artwork(1).Delete()
                     Catch ex1 As Exception
+                        CB(GetTrackArtist(aTrack), aTrack.Album, SingleTrackName, "Track Error, cannot delete art! Read only?", False)
+                        Exit Sub
                     End Try
-
-
-                    CB(GetTrackArtist(aTrack), aTrack.Album, SingleTrackName, "Track Error, cannot delete art! Read only?", False)
-                    Exit Sub
 
                 Loop
 

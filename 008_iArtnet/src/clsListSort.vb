@@ -9,8 +9,8 @@ Public Class clsListSort : Implements IComparer
         If s1.StartsWith("the ") Then s1 = s1.Remove(0, 4)
         Dim s2 As String = y.ToString
         If s2.StartsWith("the ") Then s2 = s2.Remove(0, 4)
-        ' Assumes both items start with "#" when the first one does.
-        If s1.StartsWith("#") Then
+        ' Only two "#" items compare by number; any other pair compares as text.
+        If s1.StartsWith("#") And s2.StartsWith("#") Then
             s1 = s1.Remove(0, 1)
             s2 = s2.Remove(0, 1)
             Return CInt(Val(s1) - Val(s2))

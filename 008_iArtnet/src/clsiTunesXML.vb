@@ -109,7 +109,8 @@ Public Class clsiTunesXML
         ' hope for the best - this is for 5.0
         CurMode = FileMode.ModeTracks
         Dim curFile As Integer = FreeFile()
-        ' Parsing reads a temporary copy of the export, not the file in place.
+        ' Parsing reads a temporary copy of the export, not the file in place; the copy is deleted
+        ' after.
         Dim tempFile As String = System.IO.Path.GetTempFileName
         FileCopy(XMLFile, tempFile)
         XMLFile = tempFile
@@ -126,6 +127,12 @@ Public Class clsiTunesXML
         End While
         CurMode = FileMode.ModeOver
         FileStream.Close()
+        File.Delete(tempFile)
+        ' The last track has no next Track ID key to close it, so it gets its placeholders here.
+        If (TrackNum >= 0) Then
+            If (Len(Tracks(TrackNum).Genre) = 0) Then Tracks(TrackNum).Genre = "[Unknown Genre]"
+            If (Len(Tracks(TrackNum).Artist) = 0) Then Tracks(TrackNum).Artist = "[Unknown Artist]"
+        End If
     End Sub
 
     Private Function GetString(ByRef Line As String) As String

@@ -31,19 +31,18 @@ Public Class frmDownload
                 Dim ImageBytes As Byte() = pDownload.Download(Me.FileFrom, New WebDownload.DownloadProgressHandler(AddressOf Me.DownloadProgress))
                 If ImageBytes IsNot Nothing Then
                     Dim Writer As BinaryWriter
-                    'Opening the file for writing
-                    Dim outFile As New FileStream(Me.FileTO, FileMode.CreateNew)
-                    Writer = New BinaryWriter(outFile)
-                    Writer.Write(ImageBytes)
-                    Writer.Close()
-                    outFile.Close()
-                    outFile = Nothing
+                    'Opening the file for writing, over an older copy
+                    Using outFile As New FileStream(Me.FileTO, FileMode.Create)
+                        Writer = New BinaryWriter(outFile)
+                        Writer.Write(ImageBytes)
+                        Writer.Close()
+                    End Using
                     Writer = Nothing
                 End If
             Catch ex As WebException
                 LogNow("Error!")
                 MsgBox("Error loading image..")
-                Me.Close()
+                CloseForm()
                 Exit Sub
             Finally
                 pDownload = Nothing
@@ -59,8 +58,19 @@ Public Class frmDownload
             LogNow("Error on DL : " & ex.ToString)
             Exit Sub
         Finally
-            Me.Close()
+            CloseForm()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The download thread may not touch the form, so it has the form's own thread close it.
+    ''' </summary>
+    Private Sub CloseForm()
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+        Else
+            Me.Close()
+        End If
     End Sub
 
     Public Sub Download(ByVal From As String, ByVal ToFile As String)
@@ -72,6 +82,11 @@ Public Class frmDownload
     End Sub
 
     Public Sub DownloadProgress(ByVal bytesSoFar As Integer, ByVal totalBytes As Integer)
+        ' Called on the download thread; the bar is set on the form's own thread.
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New WebDownload.DownloadProgressHandler(AddressOf DownloadProgress), bytesSoFar, totalBytes)
+            Exit Sub
+        End If
         ' Maximum is set first so Value is checked against the new total.
         Me.prgDownload.Maximum = totalBytes
         Me.prgDownload.Value = bytesSoFar

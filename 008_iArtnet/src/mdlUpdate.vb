@@ -36,12 +36,13 @@ Friend Module mdlUpdate
         End If
     End Function
 
-    Private Function CalcVersion(ByVal v As String) As Integer
-        Dim rv As Integer
+    Private Function CalcVersion(ByVal v As String) As Long
+        Dim rv As Long
         Dim arrNew() As String = v.Split(CChar("."))
         rv = 0
         For i As Integer = 0 To 3
-            rv *= 100
+            ' Each part of a version is at most 65535, so each gets 16 bits of its own.
+            rv *= 65536
             If i < arrNew.Length Then
                 rv += Integer.Parse(arrNew(i))
             End If
@@ -126,7 +127,7 @@ Friend Module mdlUpdate
             Dim d() As String = Split(Text.Encoding.ASCII.GetString(bData).Replace(Chr(13), ""), Chr(10))
             Dim Packages As List(Of PackageType) = ParseFile(d)
             Try
-                If Dir$(System.IO.Path.Combine(Application.StartupPath, "update") & "*") = "" Then
+                If Dir$(System.IO.Path.Combine(Application.StartupPath, "update") & "*") <> "" Then
                     Kill(System.IO.Path.Combine(Application.StartupPath, "update") & "*")
                 End If
             Catch

@@ -7,8 +7,7 @@ Imports iArt.Interfaces.CommonFunctions
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Lyrics source for the host; one instance keeps its log in a field that is never cleared, so the
-''' log grows across calls.
+''' Lyrics source for the host; one instance keeps the log of its latest search in a field.
 ''' </summary>
 Public Class LyrcLyricsPlugin
     Implements ILyricsPlugin
@@ -33,10 +32,9 @@ Public Class LyrcLyricsPlugin
         Dim lyrics As String = ""
         Dim objWeb As New WebClient
         Dim sContents As String
-        Dim strURL As String = "http://www.lyrc.com.ar/tema1en.php?artist=" & Search1 & "&songname=" & Search2
-        ' This local hides the field: lines added to it are never passed to the host. Only LogNow
-        ' writes the log that LyricsComplete receives.
-        Dim logInfo As String = ""
+        Dim strURL As String = "http://www.lyrc.com.ar/tema1en.php?artist=" & Uri.EscapeDataString(Search1) & "&songname=" & Uri.EscapeDataString(Search2)
+        ' Each search starts a new log, which LyricsComplete receives.
+        Me.logInfo = ""
         Dim ReferCount = 0
         Do
             Try
@@ -50,7 +48,7 @@ Public Class LyrcLyricsPlugin
                 LogNow("Checking page : " & strURL)
                 UpdateStatus("Checking page on lyrc, attempt " & (ReferCount + 1).ToString)
 
-                sContents = Encoding.ASCII.GetString(GetURLCache(strURL))
+                sContents = Encoding.UTF8.GetString(GetURLCache(strURL))
                 logInfo = logInfo & vbCrLf & "Downloading " & strURL
 
                 ' IndexOf is 0-based, so this is the 0-based index just past the marker. The same
@@ -65,10 +63,10 @@ Public Class LyrcLyricsPlugin
                 If endIndex <= 0 Then endIndex = endIndex2
                 logInfo = logInfo & vbCrLf & "Start is " & startIndex & " & end is " & endIndex
 
-                If startIndex < 0 Or endIndex < 0 Or InStr(sContents, "add a lyric", CompareMethod.Text) > 0 Then
+                If Not sContents.Contains("<table align=""left"">") Or endIndex <= 0 Or InStr(sContents, "add a lyric", CompareMethod.Text) > 0 Then
                     Dim NewStartIndex As Integer = sContents.IndexOf("Suggestions : <br><a href=") + Len("Suggestions : <br><a href=") + 1
                     Dim NewEndIndex As Integer = InStr(NewStartIndex, sContents, ">", CompareMethod.Text)
-                    If NewStartIndex > 0 And NewEndIndex > 0 Then
+                    If sContents.Contains("Suggestions : <br><a href=") And NewEndIndex > 0 Then
                         ' Mid starts after the opening quote, and the length drops the closing
                         ' quote before ">".
                         strURL = "http://www.lyrc.com.ar/" & Mid(sContents, NewStartIndex + 1, NewEndIndex - NewStartIndex - 2)
@@ -78,15 +76,15 @@ Public Class LyrcLyricsPlugin
                         GoTo CheckNext
                     Else
                         lyrics = ""
-                        ' Returns without calling LyricsComplete.
-                        Exit Sub
+                        ' Ends the search with no lyrics, which LyricsComplete still receives.
+                        Exit Do
                     End If
                 End If
 
                 ' Integer Or: lyrics are kept only when both the artist and the song name appear
-                ' in the page.
-                If (InStr(Search1, sContents) Or InStr(sContents, Search1)) Then
-                    If (InStr(Search2, sContents) Or InStr(sContents, Search2)) Then
+                ' in the page, in any case.
+                If (InStr(Search1, sContents, CompareMethod.Text) Or InStr(sContents, Search1, CompareMethod.Text)) Then
+                    If (InStr(Search2, sContents, CompareMethod.Text) Or InStr(sContents, Search2, CompareMethod.Text)) Then
                         ' If the marker ends at index 100 and "<p>" is at 150, this takes
                         ' positions 101 to 149.
                         sContents = Mid(sContents, startIndex + 1, endIndex - startIndex - 1)

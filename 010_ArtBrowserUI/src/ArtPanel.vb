@@ -16,6 +16,7 @@ Public Class ArtPanel : Inherits Panel
         Dim columns As Integer = CalculateNumCols(width)
         Dim colCount As Integer = 0
         Dim totalHeight As Integer = 0
+        Dim rowHeight As Integer = 0
         ' Only direct SingleArt children are measured and laid out. Other children are skipped.
         For Each child As SingleArt In Me.Children.OfType(Of SingleArt)()
             child.Width = childWidth
@@ -23,9 +24,13 @@ Public Class ArtPanel : Inherits Panel
             If colCount = columns Then
                 colCount = 0
             End If
-            ' Each row's height comes from its first child only.
+            ' Each row is as tall as its tallest child, as ArrangeOverride lays it out.
             If colCount = 0 Then
                 totalHeight += child.DesiredSize.Height
+                rowHeight = child.DesiredSize.Height
+            ElseIf rowHeight < child.DesiredSize.Height Then
+                totalHeight += child.DesiredSize.Height - rowHeight
+                rowHeight = child.DesiredSize.Height
             End If
             colCount += 1
         Next

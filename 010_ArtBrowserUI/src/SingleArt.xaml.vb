@@ -19,7 +19,8 @@ Public Partial Class SingleArt : Inherits UserControl
     ''' </summary>
     Private Sub imgAlbum_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs) Handles imgAlbum.SizeChanged
         If e.WidthChanged Then
-            imgAlbum.Height = imgAlbum.Width
+            ' The width as laid out; Width itself is not a number when the layout sizes the image.
+            imgAlbum.Height = e.NewSize.Width
             ' Keeps the caption no wider than the image.
             lblAlbumText.MaxWidth = e.NewSize.Width
         End If

@@ -29,6 +29,7 @@ Public Class InterfacesTests
 
         Assert.Equal("Hi", mdlCommon.GetBetween("x<b>Hi</b>", "<B>", "</b>"))
         Assert.Equal("", mdlCommon.GetBetween("x<b>Hi", "<b>", "</b>"))
+        Assert.Equal("", mdlCommon.GetBetween("<b></b> and <b>later</b>", "<b>", "</b>"))
 
         Assert.Equal("a.jpg", mdlCommon.GetFile("C:\Music/x\a.jpg"))
         Assert.Equal("b.jpg", mdlCommon.GetFile("/music/b.jpg"))

@@ -16,6 +16,7 @@ Public Class LibraryTests
         Next
         Assert.Contains("i'd wait for you", New FilterLyricsFreak().GetLyricsInPage(Pages.Values(1)))
         Assert.Contains("hums<br>" & vbLf & "i'd wait", New FilterMetroLyrics().GetLyricsInPage(Pages.Values(3)))
+        Assert.StartsWith("un café noir, the rain won’t stop", New FilterMetroLyrics().GetLyricsInPage("http://www.metrolyrics.com/lyrics/105/Lena-and-the-Lanterns/Paris-Rain"))
     End Sub
 
     <Fact>

@@ -27,6 +27,11 @@ Public Class PluginTests
         Assert.Equal("The Aurora Band", Albums(0).Artist.Single())
         Assert.Equal("http://images.amazon.com/images/0.L.jpg", Albums(0).Image)
         Assert.Contains("Downloading results, page 2", Status)
+
+        ' An item without any image gives its slot to the next item, with none of its own artists and tracks.
+        Dim AfterImageless As AlbumType = SearchAmazon("The Cellar Kids", "Cellar").Single()
+        Assert.Equal({"Basement Tapes", "The Cellar Kids"}, {AfterImageless.Name, AfterImageless.Artist.Single()})
+        Assert.Equal({"Untitled Demo", "Second Demo"}, AfterImageless.Tracks)
     End Sub
 
     <Fact>
@@ -93,6 +98,8 @@ Public Class PluginTests
     Public Sub LyrcFindsLyricsFollowsASuggestionOrGivesNoAnswer()
         Assert.StartsWith("up on the rooftops, the city hums" & vbLf, GetLyrics(New Lyrc.Plugin.LyrcLyricsPlugin, "Mara Quinn", "Rooftops"))
         Assert.StartsWith("the train is late", GetLyrics(New Lyrc.Plugin.LyrcLyricsPlugin, "Mara Quinn", "Subway"))
-        Assert.Null(GetLyrics(New Lyrc.Plugin.LyrcLyricsPlugin, "Nobody Known", "No Song"))
+        Assert.StartsWith("up on the rooftops", GetLyrics(New Lyrc.Plugin.LyrcLyricsPlugin, "mara quinn", "rooftops"))
+        Assert.StartsWith("un café noir, the rain won’t stop", GetLyrics(New Lyrc.Plugin.LyrcLyricsPlugin, "Lena + the Lanterns", "Paris Rain"))
+        Assert.Equal("", GetLyrics(New Lyrc.Plugin.LyrcLyricsPlugin, "Nobody Known", "No Song"))
     End Sub
 End Class

@@ -15,6 +15,8 @@ Public Class ProgramTests
         Settings.FixEmptyAlbum = True
         Settings.AddFolder = False
         Settings.CompilationOff = False
+        ' Each window is touched from its own thread only, the download's too.
+        Control.CheckForIllegalCrossThreadCalls = True
     End Sub
 
     Private Function StartMain() As frmMain

@@ -112,11 +112,11 @@ Public Class RuleTests
                     End Function
 
         File.WriteAllBytes(Picture, New Byte(99) {})
-        Assert.Equal({"Album Pic Corrupt : Too small!", "Success!"}, Apply({"City Echoes", "1998", "cover.jpg"}))
+        Assert.Equal({"Album Pic Corrupt : Too small!"}, Apply({"City Echoes", "1998", "cover.jpg"}))
         Assert.True(File.Exists(AlbumFile))
-        Assert.Equal({"No album pic file for this album!", "Success!"}, Apply({"City Echoes", "1998", "NONE"}))
+        Assert.Equal({"No album pic file for this album!"}, Apply({"City Echoes", "1998", "NONE"}))
         File.Delete(Picture)
-        Assert.Equal({"Cache Corrupt : Album file not found!", "Success!"}, Apply({"City Echoes", "1998", "cover.jpg"}))
+        Assert.Equal({"Cache Corrupt : Album file not found!"}, Apply({"City Echoes", "1998", "cover.jpg"}))
         Assert.False(File.Exists(AlbumFile))
         Assert.Empty(Apply(Nothing))
         Assert.All(Tracks("City Echoes"), Sub(t) Assert.Equal(0, t.Artwork.Count))
@@ -136,6 +136,22 @@ Public Class RuleTests
         Settings.CompilationOff = False
         SaveInformation(Compilation, "Summer Hits 2005", "Mara Quinn", "", AddressOf Report)
         Assert.All(Tracks("Summer Hits 2005"), Sub(t) Assert.Equal(1, t.Artwork.Count))
+
+        ' Art that a track already has is kept, unless AlbumReplace puts the album file's in its place.
+        Dim AlbumFile As String = AlbumFileWithPicture("City Echoes")
+        Tracks("City Echoes").ForEach(Sub(t) t.AddArtworkFromFile(AlbumFile))
+        Settings.AlbumReplace = True
+        Try
+            SaveInformation(AlbumFile, "City Echoes", "Mara Quinn", "", AddressOf Report)
+        Finally
+            Settings.AlbumReplace = False
+        End Try
+        Dim Saved As String = Path.Combine(NewFolder(), "saved.jpg")
+        Assert.All(Tracks("City Echoes"), Sub(t)
+                                               Assert.Equal(1, t.Artwork.Count)
+                                               t.Artwork(1).SaveArtworkToFile(Saved)
+                                               Assert.Equal(File.ReadAllBytes(Path.Combine(Path.GetDirectoryName(AlbumFile), "cover.jpg")), File.ReadAllBytes(Saved))
+                                           End Sub)
     End Sub
 
     Private Function Call_(ByVal Name As String, ByVal Args As Object()) As Object

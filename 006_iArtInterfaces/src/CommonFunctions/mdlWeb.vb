@@ -54,6 +54,7 @@ Public Module mdlWeb
             FileSize = sr2.Length
             ReDim foo(FileSize - 1)
             sr2.Read(foo, 0, FileSize)
+            sr2.Close()
             Return foo
         Else
             Return Nothing

@@ -110,7 +110,9 @@ Public Module mdlReflow
         For Each abbgeneric As Object In abbs
             Dim abb As Abbreviation = CType(abbgeneric, Abbreviation)
 
-            Dim find As String = "([^A-Za-z]|^)(" & abb.starts & ")(" & abb.ends & ")([^A-Za-z]|$)"
+            ' The separator after the word is only looked at, not taken, so it can also start
+            ' the next repeat of the word.
+            Dim find As String = "([^A-Za-z]|^)(" & abb.starts & ")(" & abb.ends & ")((?=[^A-Za-z]|$))"
             Input = System.Text.RegularExpressions.Regex.Replace(Input, find, AddressOf ReflowAbbreviationEvaluator, RegexOptions.IgnoreCase)
         Next
         Input = ReflowCapitals(Input)

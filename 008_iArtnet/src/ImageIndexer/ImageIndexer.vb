@@ -98,9 +98,7 @@ Public Module ImageIndexer
             If Result Is Nothing Then
                 StartTime = Now
                 Result = LoadIntoIndex(ArtistName, AlbumName)
-                ' Milliseconds is only the 0-999 part of the elapsed time, so 1.25 seconds logs as
-                ' 250.
-                LogNow("Loaded " & ArtistName & ";" & AlbumName & " in " & Now.Subtract(StartTime).Milliseconds & " milliseconds")
+                LogNow("Loaded " & ArtistName & ";" & AlbumName & " in " & Now.Subtract(StartTime).TotalMilliseconds & " milliseconds")
             End If
         End SyncLock
         Return Result
@@ -113,9 +111,12 @@ Public Module ImageIndexer
     Public Sub ResetStatus(ByVal ArtistName As String, ByVal AlbumName As String)
         ArtistName = ArtistName.ToLower
         AlbumName = AlbumName.ToLower
-        If index.ContainsKey(ArtistName) AndAlso index(ArtistName).ContainsKey(AlbumName) Then
-            index(ArtistName).Remove(AlbumName)
-        End If
+        ' The same lock as LoadPicture, which may be adding to the index on another thread.
+        SyncLock index
+            If index.ContainsKey(ArtistName) AndAlso index(ArtistName).ContainsKey(AlbumName) Then
+                index(ArtistName).Remove(AlbumName)
+            End If
+        End SyncLock
     End Sub
 
     Public Class AlbumPictureInfo
