@@ -19,11 +19,22 @@ Public Class UpdaterTests
         Process.Start("chmod", "+x """ & Program & """").WaitForExit()
     End Sub
 
-    Private Sub RunUpdater(ByVal Updater As String, ByVal Arguments As String, ByVal Home As String)
+    ''' <summary>
+    ''' Runs the updater; a dialog named by its title is answered by pressing its OK button, as a
+    ''' user does.
+    ''' </summary>
+    Private Sub RunUpdater(ByVal Updater As String, ByVal Arguments As String, ByVal Home As String, Optional ByVal Dialog As String = Nothing)
         Dim Start As New ProcessStartInfo(Updater, Arguments) With {.UseShellExecute = False}
         Start.EnvironmentVariables("HOME") = Home
         Start.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(Home, ".local", "share")
         Using Run As Process = Process.Start(Start)
+            If Dialog IsNot Nothing Then
+                Using Answer As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name """ & Dialog & """ windowactivate --sync key space") With {.UseShellExecute = False})
+                    Dim Shown As Boolean = Answer.WaitForExit(30000)
+                    If Not Shown Then Answer.Kill()
+                    Assert.True(Shown, Dialog & " was not shown")
+                End Using
+            End If
             Assert.True(Run.WaitForExit(60000), "the updater did not finish")
         End Using
     End Sub
@@ -64,6 +75,13 @@ Public Class UpdaterTests
         RunUpdater(Path.Combine(Folder, "iArtUpdater.exe"), "", NewFolder())
 
         Assert.False(File.Exists(Path.Combine(Folder, "update1.rar")))
+        AssertUpdatedAndStarted(Folder)
+
+        ' A package that cannot be unpacked is reported and kept, and iArt.net is started all the same.
+        File.Delete(Path.Combine(Folder, "started"))
+        File.WriteAllText(Path.Combine(Folder, "update2.rar"), "not an archive")
+        RunUpdater(Path.Combine(Folder, "iArtUpdater.exe"), "", NewFolder(), "iArt Update Error")
+        Assert.True(File.Exists(Path.Combine(Folder, "update2.rar")))
         AssertUpdatedAndStarted(Folder)
     End Sub
 End Class
