@@ -81,17 +81,17 @@ Public Module mdlCommon
     Public Function CleanString(ByVal AString As String, Optional ByVal RemoveSpace As Boolean = True) As String
         ' Both Nothing and "" compare equal to Nothing here, so both return "Unknown".
         If AString = Nothing Then Return "Unknown"
-        Dim ZimbleLine As String = ""
+        Dim CleanLine As String = ""
         For pos = 1 To AString.Length
             Dim asciiVal As Integer
-            Dim ZimbleChar As String = Mid(AString, pos, 1)
-            asciiVal = Asc(UCase(ZimbleChar))
+            Dim OneChar As String = Mid(AString, pos, 1)
+            asciiVal = Asc(UCase(OneChar))
             ' Keeps A-Z, a-z and digits, plus spaces only when RemoveSpace is False. "Rock & Roll
             ' 2" becomes "RockRoll2".
-            If (asciiVal >= 65 And asciiVal <= 90) Or (asciiVal = 32 And Not RemoveSpace) Or IsNumeric(ZimbleChar) Then ZimbleLine = ZimbleLine & Mid(AString, pos, 1)
+            If (asciiVal >= 65 And asciiVal <= 90) Or (asciiVal = 32 And Not RemoveSpace) Or IsNumeric(OneChar) Then CleanLine = CleanLine & Mid(AString, pos, 1)
         Next
 
-        Return ZimbleLine
+        Return CleanLine
     End Function
 
     Public Sub NewClean(ByRef TheString As String)
@@ -179,11 +179,11 @@ Public Module mdlHTML
     Private EntityList As Collection = New Collection()
 
     Private Function ReplaceEntities(ByVal Input As String) As String
-        For Each GNC As Object In EntityList
-            Dim GN As AnEntity = CType(GNC, AnEntity)
+        For Each EntityItem As Object In EntityList
+            Dim Entity As AnEntity = CType(EntityItem, AnEntity)
             ' Matching is case-sensitive, and entries are applied in file order.
-            If InStr(Input, GN.Name) > 0 Then
-                Input = Replace(Input, GN.Name, GN.Replacement)
+            If InStr(Input, Entity.Name) > 0 Then
+                Input = Replace(Input, Entity.Name, Entity.Replacement)
             End If
         Next
         Return Input

@@ -45,17 +45,16 @@ Public Module mdlWeb
 
     Private Function GetCacheVersion(ByVal URL As String) As Byte()
         Dim Name As String = GetCacheFileName(URL)
-        Dim sr2 As FileStream
+        Dim CacheStream As FileStream
         Dim FileSize As Integer
-        Dim content As String = ""
-        Dim foo() As Byte
+        Dim Content() As Byte
         If File.Exists(Name) Then
-            sr2 = New FileStream(Name, FileMode.Open, FileAccess.Read)
-            FileSize = sr2.Length
-            ReDim foo(FileSize - 1)
-            sr2.Read(foo, 0, FileSize)
-            sr2.Close()
-            Return foo
+            CacheStream = New FileStream(Name, FileMode.Open, FileAccess.Read)
+            FileSize = CacheStream.Length
+            ReDim Content(FileSize - 1)
+            CacheStream.Read(Content, 0, FileSize)
+            CacheStream.Close()
+            Return Content
         Else
             Return Nothing
         End If
@@ -69,21 +68,21 @@ Public Module mdlWeb
             If (CheckCache(URL)) Then
                 Return GetCacheVersion(URL)
             End If
-            Dim foo() As Byte = Nothing
+            Dim Content() As Byte = Nothing
             Try
-                foo = CustomWC.DownloadData(URL)
+                Content = CustomWC.DownloadData(URL)
                 ' Check if transfered as GZip
                 If (InStr(CustomWC.ResponseHeaders.ToString(), "gzip", CompareMethod.Text) > 0) Then
-                    foo = DecompressGzip(foo)
+                    Content = DecompressGzip(Content)
                 End If
                 ' Bytes are cached after decompression, so cache reads return them without
                 ' decompressing.
-                WriteCache(URL, foo)
+                WriteCache(URL, Content)
             Catch ex As Exception
                 Debug.WriteLine(ex.ToString())
             End Try
 
-            Return foo
+            Return Content
         Catch ex As Exception
             Return Nothing
         End Try
@@ -105,9 +104,9 @@ Public Module mdlWeb
     Public Sub WriteCache(ByVal URL As String, ByRef ToWrite() As Byte)
         If (ToWrite Is Nothing) Then Return
         Dim Name As String = GetCacheFileName(URL)
-        Dim sr2 As New FileStream(Name, FileMode.Create)
-        sr2.Write(ToWrite, 0, ToWrite.Length)
-        sr2.Close()
+        Dim CacheStream As New FileStream(Name, FileMode.Create)
+        CacheStream.Write(ToWrite, 0, ToWrite.Length)
+        CacheStream.Close()
     End Sub
 
 #Region "Gzip"
