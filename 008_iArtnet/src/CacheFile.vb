@@ -30,12 +30,11 @@ Module CacheFile
     ''' Deletes the cached picture together with its ".noalbum" and ".delete" marker files.
     ''' </summary>
     Public Sub DeleteInCache(ByVal CacheFile As String)
-        Dim OriginalFile As String = CacheFile
         Try
 
-            If System.IO.File.Exists(OriginalFile) Then System.IO.File.Delete(OriginalFile)
-            If System.IO.File.Exists(OriginalFile & ".noalbum") Then System.IO.File.Delete(OriginalFile & ".noalbum")
-            If System.IO.File.Exists(OriginalFile & ".delete") Then System.IO.File.Delete(OriginalFile & ".delete")
+            If System.IO.File.Exists(CacheFile) Then System.IO.File.Delete(CacheFile)
+            If System.IO.File.Exists(CacheFile & ".noalbum") Then System.IO.File.Delete(CacheFile & ".noalbum")
+            If System.IO.File.Exists(CacheFile & ".delete") Then System.IO.File.Delete(CacheFile & ".delete")
 
             LogNow("Deleted cache file for : " & CacheFile)
 
@@ -44,8 +43,8 @@ Module CacheFile
             ' existing marker is not rewritten.
             LogNow("Could not delete in cache! Creating a .delete file for later use")
 
-            If Not System.IO.File.Exists(OriginalFile & ".delete") Then _
-                System.IO.File.WriteAllText(OriginalFile & ".delete", "DeleteFile")
+            If Not System.IO.File.Exists(CacheFile & ".delete") Then _
+                System.IO.File.WriteAllText(CacheFile & ".delete", "DeleteFile")
 
         End Try
     End Sub

@@ -76,10 +76,9 @@ Public Module GenericAlbum
         Dim Year, AlbumPicLocation As String
         Dim Tracks() As String
 
-        Dim Array() As String
+        Dim AlbumLines() As String
         Dim mysearch As IITTrackCollection
         Dim atrack As IITTrack
-        Dim tracks1() As String
 
         Try
             If Not System.IO.File.Exists(AlbumFile) Then
@@ -89,7 +88,7 @@ Public Module GenericAlbum
 
             ErrorLine &= "1"
 
-            Array = System.IO.File.ReadAllLines(AlbumFile)
+            AlbumLines = System.IO.File.ReadAllLines(AlbumFile)
 
             AlbumName = ""
             Year = ""
@@ -99,7 +98,7 @@ Public Module GenericAlbum
             ReDim Tracks(0)
 
             Try
-                AlbumName = Array(0)
+                AlbumName = AlbumLines(0)
 
                 ' "SkipAlways" in the album line marks an album the user never wants changed, so
                 ' no track is touched.
@@ -109,16 +108,15 @@ Public Module GenericAlbum
                     Exit Sub
                 End If
 
-                Year = Array(1)
-                AlbumPicLocation = Array(2)
+                Year = AlbumLines(1)
+                AlbumPicLocation = AlbumLines(2)
 
                 ErrorLine &= "3"
 
                 ' The track list line is optional; RemoveEmptyEntries drops blanks from separators
                 ' that meet or trail.
-                If UBound(Array) >= 3 Then
-                    tracks1 = New String() {"||"}
-                    Tracks = Array(3).Split(New String() {"||"}, StringSplitOptions.RemoveEmptyEntries)
+                If UBound(AlbumLines) >= 3 Then
+                    Tracks = AlbumLines(3).Split(New String() {"||"}, StringSplitOptions.RemoveEmptyEntries)
                 End If
 
                 ErrorLine &= "4"

@@ -11,7 +11,7 @@ Public Class clsiTunesXML
     ''' <summary>
     ''' ModeEmpty holds until a parse starts. In that mode the getters return 0 or Nothing.
     ''' </summary>
-    Private Enum FileMode
+    Private Enum ParseMode
         ModeEmpty = 99
         ModeTracks = 0
         ModePlaylists = 1
@@ -19,7 +19,7 @@ Public Class clsiTunesXML
     End Enum
 
     Private LoadedXML As Boolean
-    Private CurMode As FileMode
+    Private CurMode As ParseMode
     Public Tracks As List(Of iTunesXML.TrackT)
     Public Playlists As List(Of iTunesXML.PlaylistT)
     Private TrackMax As Integer
@@ -33,7 +33,7 @@ Public Class clsiTunesXML
     Private PlaylistNum As Integer
 
     Public Function GetPlaylistMax() As Integer
-        If (CurMode = FileMode.ModeEmpty) Then
+        If (CurMode = ParseMode.ModeEmpty) Then
             Return 0
         Else
             Return PlaylistNum
@@ -41,7 +41,7 @@ Public Class clsiTunesXML
     End Function
 
     Public Function GetiTunesMax() As Integer
-        If (CurMode = FileMode.ModeEmpty) Then
+        If (CurMode = ParseMode.ModeEmpty) Then
             Return 0
         Else
             Return TrackNum
@@ -77,7 +77,7 @@ Public Class clsiTunesXML
     End Function
 
     Public Function GetPlaylistList(ByVal Index As Integer) As String
-        If (CurMode = FileMode.ModeEmpty) Then
+        If (CurMode = ParseMode.ModeEmpty) Then
             Return Nothing
         End If
         Dim theList As String = ""
@@ -97,7 +97,7 @@ Public Class clsiTunesXML
     ''' An ID that was never parsed makes Item throw KeyNotFoundException.
     ''' </summary>
     Public Function GetTrackByID(ByRef TheID As Integer) As iTunesXML.TrackT
-        If (CurMode = FileMode.ModeEmpty) Then
+        If (CurMode = ParseMode.ModeEmpty) Then
             Return Nothing
         End If
         Dim theItem As Integer = TrackID.Item(TheID)
@@ -107,26 +107,25 @@ Public Class clsiTunesXML
 
     Private Sub ParseiTunesXMl(ByVal XMLFile As String)
         ' hope for the best - this is for 5.0
-        CurMode = FileMode.ModeTracks
-        Dim curFile As Integer = FreeFile()
+        CurMode = ParseMode.ModeTracks
         ' Parsing reads a temporary copy of the export, not the file in place; the copy is deleted
         ' after.
         Dim tempFile As String = System.IO.Path.GetTempFileName
         FileCopy(XMLFile, tempFile)
         XMLFile = tempFile
-        Dim FileStream As New StreamReader(XMLFile, System.Text.Encoding.UTF8)
+        Dim Reader As New StreamReader(XMLFile, System.Text.Encoding.UTF8)
         ' The first line is skipped unparsed.
-        FileStream.ReadLine()
+        Reader.ReadLine()
         While True
-            Dim theLine As String = FileStream.ReadLine
+            Dim theLine As String = Reader.ReadLine
             If Not (theLine Is Nothing) Then
                 iTParse(theLine)
             Else
                 Exit While
             End If
         End While
-        CurMode = FileMode.ModeOver
-        FileStream.Close()
+        CurMode = ParseMode.ModeOver
+        Reader.Close()
         File.Delete(tempFile)
         ' The last track has no next Track ID key to close it, so it gets its placeholders here.
         If (TrackNum >= 0) Then
@@ -140,9 +139,9 @@ Public Class clsiTunesXML
         ' Numeric character references become characters, so "Caf&#233;" becomes "Café". Named
         ' entities such as &amp; are left as written.
         For Each m As Match In Regex.Matches(Res, "\&\#([0-9]+)\;")
-            Dim Chari As Integer = 0
-            Integer.TryParse(m.Groups(1).Value, Chari)
-            Res = Replace(Res, m.Value, ChrW(Chari), 1, 1)
+            Dim CharCode As Integer = 0
+            Integer.TryParse(m.Groups(1).Value, CharCode)
+            Res = Replace(Res, m.Value, ChrW(CharCode), 1, 1)
         Next
         Return Res
     End Function
@@ -150,7 +149,7 @@ Public Class clsiTunesXML
     Private Function iTParse(ByRef Line As String) As Boolean
         ' Every line after the Playlists key is treated as playlist data.
         If Line.StartsWith(vbTab & "<key>Playlists") Then
-            CurMode = FileMode.ModePlaylists
+            CurMode = ParseMode.ModePlaylists
             'This must come before the Track check as it shares a lot of matches
         ElseIf Line.StartsWith(vbTab & vbTab & vbTab & vbTab & vbTab & "<key>Track ID") Then
             Dim TrackID As Integer = Integer.Parse(GetBetween(Line, "<integer>", "</integer>"))
@@ -181,7 +180,7 @@ Public Class clsiTunesXML
             Tracks(TrackNum).ActualArtist = GetString(Line)
         ElseIf Line.StartsWith(vbTab & vbTab & vbTab & "<key>Name") Then
             'Name can be the stem of a playlist
-            If (CurMode = FileMode.ModePlaylists) Then
+            If (CurMode = ParseMode.ModePlaylists) Then
                 PlaylistNum = PlaylistNum + 1
                 Playlists.Add(New iTunesXML.PlaylistT)
                 Playlists.Item(PlaylistNum).Name = GetString(Line)
@@ -204,7 +203,7 @@ Public Class clsiTunesXML
     End Function
 
     Public Sub New()
-        CurMode = FileMode.ModeEmpty
+        CurMode = ParseMode.ModeEmpty
         Tracks = New List(Of iTunesXML.TrackT)
         Playlists = New List(Of iTunesXML.PlaylistT)
         TrackMax = 0

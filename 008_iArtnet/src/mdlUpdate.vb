@@ -38,13 +38,13 @@ Friend Module mdlUpdate
 
     Private Function CalcVersion(ByVal v As String) As Long
         Dim rv As Long
-        Dim arrNew() As String = v.Split(CChar("."))
+        Dim Parts() As String = v.Split(CChar("."))
         rv = 0
         For i As Integer = 0 To 3
             ' Each part of a version is at most 65535, so each gets 16 bits of its own.
             rv *= 65536
-            If i < arrNew.Length Then
-                rv += Integer.Parse(arrNew(i))
+            If i < Parts.Length Then
+                rv += Integer.Parse(Parts(i))
             End If
         Next
         Return rv
@@ -66,11 +66,11 @@ Friend Module mdlUpdate
     Private Function BuildPluginCache() As Dictionary(Of String, String)
         Dim d As New Dictionary(Of String, String)
         Dim plugins() As PluginServices.AvailablePlugin
-        For Each i As String In New String() {"iArt.Interfaces.ILyricsPlugin", "iArt.Interfaces.IPlugin"}
-            plugins = PluginServices.FindPlugins(System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath), i)
+        For Each InterfaceName As String In New String() {"iArt.Interfaces.ILyricsPlugin", "iArt.Interfaces.IPlugin"}
+            plugins = PluginServices.FindPlugins(System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath), InterfaceName)
             For Each ap As PluginServices.AvailablePlugin In plugins
-                Dim l As IBasicPlugin = CType(PluginServices.CreateInstance(ap), IBasicPlugin)
-                d.Add(l.Name, l.GetVersion)
+                Dim Plugin As IBasicPlugin = CType(PluginServices.CreateInstance(ap), IBasicPlugin)
+                d.Add(Plugin.Name, Plugin.GetVersion)
             Next
         Next
         Return d
@@ -141,9 +141,9 @@ Friend Module mdlUpdate
 
             If Packages.Count > 0 Then
                 If MessageBox.Show(m, "Updates available", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
-                    For Each i As PackageType In Packages
+                    For Each Package As PackageType In Packages
                         Dim fmu As New frmUpdate
-                        fmu.DownloadPackage(i)
+                        fmu.DownloadPackage(Package)
                         fmu = Nothing
                     Next
                     If Dir$(IO.Path.Combine(GetUpdatesPath(), "update") & "*") = "" Then
