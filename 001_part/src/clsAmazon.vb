@@ -91,8 +91,7 @@ Public Class clsAmazon
         hash.Key = utf8.GetBytes(key)
 
         ' Return base64-encoded digest of encoded message
-        Dim sig As String = Convert.ToBase64String(hash.ComputeHash(data))
-        Return sig
+        Return Convert.ToBase64String(hash.ComputeHash(data))
     End Function
 
     ''' <summary>
@@ -123,11 +122,9 @@ Public Class clsAmazon
 
         Dim sortedParamKeys As New List(Of String)
         Dim pKeys As Dictionary(Of String, String).KeyCollection.Enumerator
-        Dim pk As String
         pKeys = params.Keys.GetEnumerator
         While pKeys.MoveNext
-            pk = pKeys.Current
-            sortedParamKeys.Add(pk)
+            sortedParamKeys.Add(pKeys.Current)
         End While
         SortList(sortedParamKeys)
 
@@ -170,10 +167,10 @@ Public Class clsAmazon
         Dim TargetNode As XML.XMLNode
         Dim InList As XML.XMLNode
         Dim InNode As XML.XMLNode
-        Dim SongDet As Integer = 0
+        Dim AlbumIndex As Integer = 0
         Dim i As Integer
-        Dim BoolTemp As Boolean
-        Dim UbasePrev As Boolean
+        Dim LargeArt As Boolean
+        Dim AlbumsSized As Boolean
         Dim URL As String
         Dim PageNum As Integer = 1
 
@@ -256,7 +253,7 @@ Public Class clsAmazon
 
                     ElseIf TargetNode.Name = "TotalResults" Then
                         ' At most ten pages are read, so no more results than ten pages of this size are kept in advance; the array still grows as items arrive
-                        If Not UbasePrev Then ReDim Albums(Min(Convert.ToInt32(TargetNode.InnerText), InNode.ChildNodes.Count * 10)) : Albums(SongDet).Artist = New List(Of String)() : Albums(SongDet).Tracks = New List(Of String) : UbasePrev = True
+                        If Not AlbumsSized Then ReDim Albums(Min(Convert.ToInt32(TargetNode.InnerText), InNode.ChildNodes.Count * 10)) : Albums(AlbumIndex).Artist = New List(Of String)() : Albums(AlbumIndex).Tracks = New List(Of String) : AlbumsSized = True
 
                     ElseIf TargetNode.Name = "Item" Then
                         TargetList = TargetNode
@@ -271,22 +268,21 @@ Public Class clsAmazon
                                         TargetNode = InList.ChildNodes.Item(x)
                                         Select Case TargetNode.Name
                                             Case "Title"
-                                                Albums(SongDet).Name = TargetNode.InnerText
-                                                Albums(SongDet).ArtSize = -99
+                                                Albums(AlbumIndex).Name = TargetNode.InnerText
+                                                Albums(AlbumIndex).ArtSize = -99
                                             Case "Artist"
-                                                Albums(SongDet).Artist.Add(TargetNode.InnerText)
+                                                Albums(AlbumIndex).Artist.Add(TargetNode.InnerText)
                                             Case "ReleaseDate"
                                                 ' For example, "1999-05-01" gives "1999". A date
                                                 ' shorter than four characters throws, and the
                                                 ' general handler then replaces all results.
-                                                Albums(SongDet).Year = TargetNode.InnerText.Substring(0, 4)
+                                                Albums(AlbumIndex).Year = TargetNode.InnerText.Substring(0, 4)
                                         End Select
 
                                     Next
                                 Case "Tracks"
                                     Dim lNode As XML.XMLNode
                                     Dim l, m As Integer
-                                    l = 0
 
                                     ' Every disc appends its tracks to Tracks, and TrackCount
                                     ' counts them all. Discs of 10 and 12 tracks give 22 entries
@@ -296,20 +292,19 @@ Public Class clsAmazon
 
                                         If lNode IsNot Nothing Then
 
-                                            m = 0
                                             For m = 0 To lNode.ChildNodes.Count - 1
-                                                Albums(SongDet).Tracks.Add(lNode.ChildNodes(m).InnerText)
+                                                Albums(AlbumIndex).Tracks.Add(lNode.ChildNodes(m).InnerText)
                                             Next
-                                            Albums(SongDet).TrackCount = Albums(SongDet).Tracks.Count
+                                            Albums(AlbumIndex).TrackCount = Albums(AlbumIndex).Tracks.Count
 
 
                                         End If
                                     Next
                                 Case "DetailPageURL"
                                     If Not TargetNode.InnerText Is Nothing Then
-                                        Albums(SongDet).ProductPage = CStr(TargetNode.InnerText)
+                                        Albums(AlbumIndex).ProductPage = TargetNode.InnerText
                                     Else
-                                        Albums(SongDet).ProductPage = ""
+                                        Albums(AlbumIndex).ProductPage = ""
                                     End If
                                 ' If several URL children exist, the last one wins. The same holds
                                 ' for the medium and small images.
@@ -317,21 +312,21 @@ Public Class clsAmazon
                                     Dim l As Integer
                                     For l = 0 To TargetNode.ChildNodes.Count - 1
                                         If TargetNode.ChildNodes(l).Name = "URL" Then
-                                            Albums(SongDet).Image = TargetNode.ChildNodes(l).InnerText
+                                            Albums(AlbumIndex).Image = TargetNode.ChildNodes(l).InnerText
                                         End If
                                     Next
                                 Case "MediumImage"
                                     Dim l As Integer
                                     For l = 0 To TargetNode.ChildNodes.Count - 1
                                         If TargetNode.ChildNodes(l).Name = "URL" Then
-                                            Albums(SongDet).ImageMed = TargetNode.ChildNodes(l).InnerText
+                                            Albums(AlbumIndex).ImageMed = TargetNode.ChildNodes(l).InnerText
                                         End If
                                     Next
                                 Case "SmallImage"
                                     Dim l As Integer
                                     For l = 0 To TargetNode.ChildNodes.Count - 1
                                         If TargetNode.ChildNodes(l).Name = "URL" Then
-                                            Albums(SongDet).ImageSmall = TargetNode.ChildNodes(l).InnerText
+                                            Albums(AlbumIndex).ImageSmall = TargetNode.ChildNodes(l).InnerText
                                         End If
                                     Next
                             End Select
@@ -340,35 +335,35 @@ Public Class clsAmazon
 
                         ' With LargeArt true, Image keeps only the large image. Otherwise it falls
                         ' back to the medium image, then the small one.
-                        BoolTemp = CBool(GetOption("LargeArt", "False"))
-                        If Albums(SongDet).Image = "" And Albums(SongDet).ImageMed <> "" And BoolTemp = False Then
-                            Albums(SongDet).Image = Albums(SongDet).ImageMed
+                        LargeArt = CBool(GetOption("LargeArt", "False"))
+                        If Albums(AlbumIndex).Image = "" And Albums(AlbumIndex).ImageMed <> "" And LargeArt = False Then
+                            Albums(AlbumIndex).Image = Albums(AlbumIndex).ImageMed
                         End If
-                        If Albums(SongDet).Image = "" And Albums(SongDet).ImageSmall <> "" And BoolTemp = False Then
-                            Albums(SongDet).Image = Albums(SongDet).ImageSmall
+                        If Albums(AlbumIndex).Image = "" And Albums(AlbumIndex).ImageSmall <> "" And LargeArt = False Then
+                            Albums(AlbumIndex).Image = Albums(AlbumIndex).ImageSmall
                         End If
 
-                        ' Items with no image at all do not advance SongDet, so the next item
+                        ' Items with no image at all do not advance AlbumIndex, so the next item
                         ' writes into the same slot, once the skipped item's artists and tracks
                         ' are cleared from it.
-                        If Albums(SongDet).ImageSmall = "" And Albums(SongDet).ImageMed = "" And Albums(SongDet).Image = "" Then
-                            Albums(SongDet).Artist.Clear()
-                            Albums(SongDet).Tracks.Clear()
+                        If Albums(AlbumIndex).ImageSmall = "" And Albums(AlbumIndex).ImageMed = "" And Albums(AlbumIndex).Image = "" Then
+                            Albums(AlbumIndex).Artist.Clear()
+                            Albums(AlbumIndex).Tracks.Clear()
                             Continue For
                         End If
 
                         ' Advances to the next slot, growing the array by one past the
                         ' preallocated size. Its lists must exist before the next item calls
                         ' Artist.Add or Tracks.Add.
-                        SongDet = SongDet + 1
-                        If SongDet > UBound(Albums) Then ReDim Preserve Albums(SongDet)
-                        Albums(SongDet).Artist = New List(Of String)
-                        Albums(SongDet).Tracks = New List(Of String)
-                        Albums(SongDet).Image = ""
-                        Albums(SongDet).ImageMed = ""
-                        Albums(SongDet).ImageSmall = ""
-                        Albums(SongDet).ProductPage = ""
-                        Albums(SongDet).Year = "0"
+                        AlbumIndex = AlbumIndex + 1
+                        If AlbumIndex > UBound(Albums) Then ReDim Preserve Albums(AlbumIndex)
+                        Albums(AlbumIndex).Artist = New List(Of String)
+                        Albums(AlbumIndex).Tracks = New List(Of String)
+                        Albums(AlbumIndex).Image = ""
+                        Albums(AlbumIndex).ImageMed = ""
+                        Albums(AlbumIndex).ImageSmall = ""
+                        Albums(AlbumIndex).ProductPage = ""
+                        Albums(AlbumIndex).Year = "0"
                     End If
                 Next
 

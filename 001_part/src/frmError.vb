@@ -32,10 +32,10 @@ Public Class frmError
     Private Sub TmrAutoClose_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TmrAutoClose.Tick
         ' Static keeps the count between ticks. At the 1000 ms interval, the third tick shows "7
         ' seconds" and the tenth tick closes the form, about ten seconds in.
-        Static lblRuns As Integer
-        lblRuns += 1
-        Me.Text = "iArt Amazon Error Manager [Will Auto Close in " & CType((10 - lblRuns), String) & " seconds]"
-        If lblRuns >= 10 Then
+        Static Ticks As Integer
+        Ticks += 1
+        Me.Text = "iArt Amazon Error Manager [Will Auto Close in " & (10 - Ticks) & " seconds]"
+        If Ticks >= 10 Then
             Button1_Click(sender, e)
         End If
     End Sub
