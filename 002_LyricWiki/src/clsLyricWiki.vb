@@ -7,8 +7,7 @@ Imports System.Text.RegularExpressions
 
 Public Class clsLyricWiki
     Implements iArt.Interfaces.ILyricsPlugin
-    Private Function CU(ByVal s As String) As String
-        Dim arr() As String = Regex.Split(s, "\s+") 'split on whitespace
+    Private Function FormatForURL(ByVal s As String) As String
         s = StrConv(s, VbStrConv.ProperCase) 'capitalize properly
         ' Casing comes before escaping, so "the beatles" becomes "The%20Beatles".
         s = Uri.EscapeDataString(s) 'escape the URI
@@ -16,7 +15,7 @@ Public Class clsLyricWiki
     End Function
 
     Private Function getPageURL(ByVal Artist As String, ByVal Song As String)
-        Dim URL As String = "http://lyrics.wikia.com/api.php?action=lyrics&func=getSong&fmt=xml&artist=" & CU(Artist) & "&song=" & CU(Song)
+        Dim URL As String = "http://lyrics.wikia.com/api.php?action=lyrics&func=getSong&fmt=xml&artist=" & FormatForURL(Artist) & "&song=" & FormatForURL(Song)
         Return URL
     End Function
 

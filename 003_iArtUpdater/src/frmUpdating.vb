@@ -54,9 +54,9 @@ Public Class frmUpdating
             Dim objLoader As Decompressor
             ' Dir starts a fresh search on every pass, so each pass takes whichever package is
             ' left; k stops the loop after 101 passes.
-            Do Until Dir(Path.Combine(Application.StartupPath, "update*"), 0) = "" Or k > 100 'vbNormal
+            Do Until Dir(Path.Combine(Application.StartupPath, "update*"), FileAttribute.Normal) = "" Or k > 100
                 k += 1
-                strFileName = Path.Combine(Application.StartupPath, Dir(Path.Combine(Application.StartupPath, "update*"), 0)) 'vbNormal
+                strFileName = Path.Combine(Application.StartupPath, Dir(Path.Combine(Application.StartupPath, "update*"), FileAttribute.Normal))
                 objLoader = New Decompressor(strFileName)
                 If objLoader.UnPackAll(Application.StartupPath) = False Then
                     Throw New Exception("Could not extract " & Path.GetFileName(strFileName))

@@ -9,7 +9,7 @@ Public Class FilterAskLyrics
         ' The song number is the digit run just before ".htm"; for example ".../12345.htm" gives
         ' "12345".
         TmpStr = Regex.Match(pageURL, "\/([0-9]+).htm").Groups(1).Value
-        pageURL = "http://www.asklyrics.com/printerfriendly.php?lyric_id=" & TmpStr.ToString
+        pageURL = "http://www.asklyrics.com/printerfriendly.php?lyric_id=" & TmpStr
         TmpStr = GetPage(pageURL, Nothing)
         LogExtra("Advanced filter replace to page : " & pageURL)
 

@@ -7,7 +7,7 @@ Public Class FilterLyricsMode
 
         ' If no id is found, songID is empty and the print URL ends with "id=".
         Dim songID As String = System.Text.RegularExpressions.Regex.Match(pageText, "&id=([0-9]+)").Groups(1).Value
-        pageURL = "http://www.lyricsmode.com/?i=print_lyrics&id=" & songID.ToString
+        pageURL = "http://www.lyricsmode.com/?i=print_lyrics&id=" & songID
 
         Dim wcClient As New System.Net.WebClient
         wcClient.Headers(Net.HttpRequestHeader.Referer) = pageURL

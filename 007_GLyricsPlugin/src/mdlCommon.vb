@@ -28,35 +28,35 @@ Module mdlCommon
             Throw New Exception("Page not available. Site is down, or your internet settings and firewall need to be checked")
         End If
 
-        Dim Convertion As String = System.Text.Encoding.UTF8.GetString(pageByte)
+        Dim Utf8Text As String = System.Text.Encoding.UTF8.GetString(pageByte)
         ' The UTF-8 pass only locates the charset declaration. The match runs to the last quote on
         ' that line, so charset=utf-8" gives utf-8.
         Dim re As New Regex("charset\=.*\""")
-        Dim mc As Match = re.Match(Convertion)
-        Dim Encoder As String = ""
+        Dim mc As Match = re.Match(Utf8Text)
+        Dim EncodingName As String = ""
         If mc.Value <> "" Then
-            Encoder = mc.Value
-            Encoder = Replace(Encoder, "charset=", "")
-            Encoder = Replace(Encoder, """", "")
+            EncodingName = mc.Value
+            EncodingName = Replace(EncodingName, "charset=", "")
+            EncodingName = Replace(EncodingName, """", "")
         End If
         If (ext IsNot Nothing) AndAlso (ext.useSpecialEncoding) Then
             ' useSpecialEncoding overrides the declared charset and needs useEncoder to be set.
-            Encoder = ext.useEncoder.BodyName
+            EncodingName = ext.useEncoder.BodyName
         End If
-        Dim Convertion_strange As String = ""
-        If Encoder <> "" Then
+        Dim PageText As String = ""
+        If EncodingName <> "" Then
             ' A rejected encoding name, or an empty result, falls through to UTF-8 below.
             Try
-                Convertion_strange = System.Text.Encoding.GetEncoding(Encoder).GetString(pageByte)
+                PageText = System.Text.Encoding.GetEncoding(EncodingName).GetString(pageByte)
             Catch ex As Exception
 
             End Try
 
         End If
-        If Convertion_strange = "" Then
-            Convertion_strange = System.Text.Encoding.UTF8.GetString(pageByte)
-            If Convertion_strange.Contains("�") Then
-                Convertion_strange = Convertion_strange.Replace("�", "")
+        If PageText = "" Then
+            PageText = System.Text.Encoding.UTF8.GetString(pageByte)
+            If PageText.Contains("�") Then
+                PageText = PageText.Replace("�", "")
             End If
 
         End If
@@ -64,15 +64,15 @@ Module mdlCommon
         Try
             For i = 0 To 32
                 ' For 0–127 Chr and ChrW agree. For 128–160 Chr follows the ANSI code page.
-                Convertion_strange = Convertion_strange.Replace(ChrW(i), Chr(i))
+                PageText = PageText.Replace(ChrW(i), Chr(i))
             Next i
             For i = 127 To 160
-                Convertion_strange = Convertion_strange.Replace(ChrW(i), Chr(i))
+                PageText = PageText.Replace(ChrW(i), Chr(i))
             Next
         Catch ex As Exception
 
         End Try
-        Return Convertion_strange
+        Return PageText
     End Function
     Public ExtraInfo As String
     Public Sub LogExtra(ByVal Text As String)
@@ -91,18 +91,18 @@ Module mdlCommon
         If Debugger.IsAttached Then
             System.IO.File.WriteAllText("C:\Users\Galranix\temp.html", page)
         End If
-        Dim A As Integer = InStr(page, startM, CompareMethod.Text)
-        ' InStr is 1-based, case-insensitive and gives 0 when missing. For "ab<x>LYR</y>": A=3,
-        ' B=9, Mid(page, 6, 3) = "LYR".
-        Dim B As Integer = InStr(A + Len(startM), page, endM, CompareMethod.Text)
+        Dim StartPos As Integer = InStr(page, startM, CompareMethod.Text)
+        ' InStr is 1-based, case-insensitive and gives 0 when missing. For "ab<x>LYR</y>":
+        ' StartPos=3, EndPos=9, Mid(page, 6, 3) = "LYR".
+        Dim EndPos As Integer = InStr(StartPos + Len(startM), page, endM, CompareMethod.Text)
 
-        Call LogExtra("Downloaded page and result is  i1: " & A & "; i2: " & B)
-        If A <= 0 Or B <= 0 Then Return ""
+        Call LogExtra("Downloaded page and result is  i1: " & StartPos & "; i2: " & EndPos)
+        If StartPos <= 0 Or EndPos <= 0 Then Return ""
         If Debugger.IsAttached Then
-            Return Mid(page, A + Len(startM), B - A - Len(startM))
+            Return Mid(page, StartPos + Len(startM), EndPos - StartPos - Len(startM))
         Else
             Try
-                Return Mid(page, A + Len(startM), B - A - Len(startM))
+                Return Mid(page, StartPos + Len(startM), EndPos - StartPos - Len(startM))
             Catch ex As Exception
                 Return ""
             End Try

@@ -30,7 +30,6 @@ Public Class LyrcLyricsPlugin
 
     Public Sub GetLyrics(ByVal AutoMode As Boolean, ByVal Search1 As String, ByVal Search2 As String, ByVal resultNum As Integer, ByVal UpdateStatus As generalTypes.UpdateStatusType, ByVal LyricsComplete As generalTypes.LyricsCompleteType) Implements iArt.Interfaces.ILyricsPlugin.GetLyrics
         Dim lyrics As String = ""
-        Dim objWeb As New WebClient
         Dim sContents As String
         Dim strURL As String = "http://www.lyrc.com.ar/tema1en.php?artist=" & Uri.EscapeDataString(Search1) & "&songname=" & Uri.EscapeDataString(Search2)
         ' Each search starts a new log, which LyricsComplete receives.
@@ -124,11 +123,11 @@ CheckNext:
     End Function
 
     Public Function GetSongInfo(ByVal HTML As String) As String
-        Dim objRegEx As System.Text.RegularExpressions.Match
+        Dim SongMatch As System.Text.RegularExpressions.Match
         Dim strOutput As String
         ' The greedy match runs to the last "</u>" on the same line.
-        objRegEx = Regex.Match(HTML, "<font size='2'><b>.*</u>")
-        strOutput = objRegEx.Value.Replace("<br>", vbNewLine)
+        SongMatch = Regex.Match(HTML, "<font size='2'><b>.*</u>")
+        strOutput = SongMatch.Value.Replace("<br>", vbNewLine)
         Return StripTags(strOutput)
     End Function
 

@@ -6,9 +6,9 @@ Public Partial Class ArtList : Inherits UserControl
     ''' fields are plain public fields.
     ''' </summary>
     Public Structure AlbumType
-        Public Sub New(ByVal N As String, ByVal I As String)
-            AlbumName = N
-            _AlbumImage = I
+        Public Sub New(ByVal name As String, ByVal image As String)
+            AlbumName = name
+            _AlbumImage = image
         End Sub
         Public Property AlbumName As String
             Get
@@ -29,17 +29,17 @@ Public Partial Class ArtList : Inherits UserControl
     Public Shared ReadOnly CustomListProperty As DependencyProperty = DependencyProperty.Register("Custom", GetType(List(Of String)), GetType(ArtList))
 
     Private Sub ArtList_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
-        Dim List As New List(Of AlbumType)
+        Dim Albums As New List(Of AlbumType)
         Dim CustList As New List(Of String)
         ' 0 To 5 is inclusive, giving six entries, "Album 0" through "Album 5".
         For albumnumber As Integer = 0 To 5
 
-            List.Add(New AlbumType("Album " & albumnumber, ""))
+            Albums.Add(New AlbumType("Album " & albumnumber, ""))
             CustList.Add("Album " & albumnumber)
         Next
         ' List(Of T) raises no change notifications, so the bound ItemsSource refreshes only when
         ' a new list is assigned.
-        AlbumList = List
+        AlbumList = Albums
         CustomList = CustList
     End Sub
 

@@ -53,29 +53,29 @@ Public Class ArtPanel : Inherits Panel
         End If
         Dim childWidth As Integer = GetChildWidth(finalSize.Width)
         Dim columns As Integer = CalculateNumCols(finalSize.Width)
-        Dim l As Integer = 0
-        Dim t As Integer = 0
-        Dim f As Integer = 0
+        Dim childLeft As Integer = 0
+        Dim rowTop As Integer = 0
+        Dim colCount As Integer = 0
         Dim maxHeight As Integer
         For Each child As SingleArt In Me.Children.OfType(Of SingleArt)()
-            Dim d As Size = child.DesiredSize
+            Dim childSize As Size = child.DesiredSize
             ' The child is placed at its own desired size, while the column step stays at
             ' childWidth.
-            child.Arrange(New Rect(New Point(l, t), d))
-            If maxHeight < d.Height Then
-                maxHeight = CType(d.Height, Integer)
+            child.Arrange(New Rect(New Point(childLeft, rowTop), childSize))
+            If maxHeight < childSize.Height Then
+                maxHeight = CType(childSize.Height, Integer)
             End If
-            l += childWidth
-            f += 1
-            If f = columns Then
-                l = 0
-                t += maxHeight
-                f = 0
+            childLeft += childWidth
+            colCount += 1
+            If colCount = columns Then
+                childLeft = 0
+                rowTop += maxHeight
+                colCount = 0
                 maxHeight = 0
             End If
         Next
         ' A partial last row adds its tallest child. A full last row adds 0, because maxHeight was
         ' reset.
-        Return New Size(finalSize.Width, t + maxHeight)
+        Return New Size(finalSize.Width, rowTop + maxHeight)
     End Function
 End Class
